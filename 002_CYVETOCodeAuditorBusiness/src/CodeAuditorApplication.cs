@@ -1,4 +1,5 @@
 using System;
+using System.Windows.Forms;
 
 
 namespace CYVETO.CodeAuditor.Business
@@ -35,4 +36,88 @@ namespace CYVETO.CodeAuditor.Business
     /// Raised when a file has been processed by a rule.
     /// </summary>
     public delegate void FileProcessedEventHandler(object src, EventArgs e, int iFilesProcessed, string sFileName, string sRuleName);
+
+    /// <summary>
+    /// The one application object: the settings file, the data access and the dataset that the
+    /// wizard's steps and the business classes share.
+    /// </summary>
+    public class CodeAuditorApplication
+    {
+        public const string gstrProductName = "CYVETO Code Auditor";
+        public static readonly string gstrVersion = typeof(CodeAuditorApplication).Assembly.GetName().Version.ToString(2);
+
+        private static CodeAuditorApplication _app;
+        private XMLSettings _config;
+        private Data _dataAccess;
+        private CodeAuditorDataSet _codeAuditorDst;
+
+        /// <summary>
+        /// Reads the settings file beside the program and, with loadData, opens the database it
+        /// names and loads the dataset.
+        /// </summary>
+        private CodeAuditorApplication(bool loadConfig, bool loadData)
+        {
+            if (loadConfig)
+                _config = new XMLSettings(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Settings.xml"));
+            if (loadData)
+                LoadData();
+        }
+
+        public static CodeAuditorApplication App
+        {
+            get
+            {
+                if (_app == null)
+                    _app = new CodeAuditorApplication(true, true);
+                return _app;
+            }
+        }
+
+        public XMLSettings Config
+        {
+            get { return _config; }
+        }
+
+        public Data DataAccess
+        {
+            get { return _dataAccess; }
+        }
+
+        public CodeAuditorDataSet CodeAuditorDst
+        {
+            get { return _codeAuditorDst; }
+        }
+
+        private void LoadData()
+        {
+            _dataAccess = new Data();
+            _codeAuditorDst = new CodeAuditorDataSet();
+            _dataAccess.LoadDataSet(_codeAuditorDst);
+        }
+
+        /// <summary>
+        /// Saves the dataset's changes; a failure is shown to the user, not thrown.
+        /// </summary>
+        public void TrySave()
+        {
+            try
+            {
+                _dataAccess.SaveDataSet(_codeAuditorDst);
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show(ex.Message, gstrProductName, MessageBoxButtons.OK, MessageBoxIcon.Error);
+            }
+        }
+
+        /// <summary>
+        /// Points the settings at another database and loads it; returns whether it loaded.
+        /// </summary>
+        public bool ReloadDatabase(string dbPath)
+        {
+            _config.WriteAttribute("DbPath", dbPath);
+            LoadData();
+            return _dataAccess.IsValid;
+        }
+    }
 }

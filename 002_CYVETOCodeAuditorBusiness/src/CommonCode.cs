@@ -36,9 +36,9 @@ namespace CYVETO.CodeAuditor.Business
 
 		public static string GetDbConnString()
 		{
-			// The settings file sits beside the executing assembly; CodeBase is a file URI, so the
-			// scheme is stripped and slashes flipped to get a Windows path.
-			string directory = new FileInfo(Assembly.GetExecutingAssembly().CodeBase.Replace("file:///","").Replace("/","\\")).Directory.FullName;
+			// The settings file sits beside the executing assembly; CodeBase is a file URI, whose
+			// local path is the assembly's file.
+			string directory = new FileInfo(new Uri(Assembly.GetExecutingAssembly().CodeBase).LocalPath).Directory.FullName;
 			directory += "\\Settings.xml";
 			XMLSettings settings = new XMLSettings(directory);
 			string filepath = settings.ReadAttribute("DbPath");

@@ -10,7 +10,6 @@ using System.Diagnostics;
 using System.Xml;
 
 using CYVETO.CodeAuditor.Misc;
-using CYVETO.CodeAuditor.Business.CodeAuditorDataSetTableAdapters;
 using CYVETO.CodeAuditor.Business.DataAccess;
 using System.Text.RegularExpressions;
 using TaskScheduler;
@@ -221,7 +220,7 @@ namespace CYVETO.CodeAuditor.Business
 
 				foreach (CodeAuditorDataSet.PathRow dataRow in m_job.GetPathRows())
 				{
-					if (dataRow.PathType == (int) PathTypes.UNC)
+					if (dataRow.PathType == (int) PathTypes.Folder)
 					{
 						str.Append(dataRow.PathLoc);
 						str.Append(",");

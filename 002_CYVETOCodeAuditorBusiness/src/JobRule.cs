@@ -1,7 +1,6 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
-using CYVETO.CodeAuditor.Business.CodeAuditorDataSetTableAdapters;
 using CYVETO.CodeAuditor.Misc;
 using CYVETO.CodeAuditor.Business.DataAccess;
 

@@ -32,14 +32,14 @@ namespace CYVETO.CodeAuditor.UnitTests
 		[Test]
 		public void GetValue()
 		{
-			Assertion.Assert(Settings.GetValue("Existing Setting") == "Any Value");
+			Assert.IsTrue(Settings.GetValue("Existing Setting") == "Any Value");
 		}
 
 		[Test]
 		public void SetValue()
 		{
 			Settings.SetValue("New Value", "Hello");
-			Assertion.Assert(Settings.GetValue("New Value") == "Hello");
+			Assert.IsTrue(Settings.GetValue("New Value") == "Hello");
 		}
 
 		[Test]
@@ -48,7 +48,7 @@ namespace CYVETO.CodeAuditor.UnitTests
 			// Does not depend on SetValue running first; it checks only that a null value reads
 			// back as null.
 			Settings.SetValue("New Value", null);
-			Assertion.AssertNull("Value not deleted.",Settings.GetValue("New Value"));
+			Assert.IsNull(Settings.GetValue("New Value"), "Value not deleted.");
 		}
 	}
 }

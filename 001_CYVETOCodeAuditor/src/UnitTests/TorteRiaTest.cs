@@ -47,7 +47,7 @@ namespace CYVETO.CodeAuditor.UnitTests
 			// Passes only if the database file's read-only attribute is clear. A missing file
 			// makes Attributes throw.
 			FileInfo fi = new FileInfo(dbPath);
-			Assertion.Assert((fi.Attributes & FileAttributes.ReadOnly) == 0);
+			Assert.IsTrue((fi.Attributes & FileAttributes.ReadOnly) == 0);
 		}
 	}
 }

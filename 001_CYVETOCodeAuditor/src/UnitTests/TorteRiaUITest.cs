@@ -35,7 +35,7 @@ namespace CYVETO.CodeAuditor.UnitTests
 			// Only the top-level call on a form fails the test. Nested calls return null so the
 			// search goes on to the siblings.
 			if (f is Form)
-				Assertion.Assert("Control '" + n + "' not found.", false);
+				Assert.IsTrue(false, "Control '" + n + "' not found.");
 			return null;
 		}
 

@@ -490,9 +490,9 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			// saved.
 			m_oCurrentPath.RootUrl		= this.optURL.Checked ? this.txtUrl.Text : null;
 			m_oCurrentPath.PathException = this.txtPathException.Text;
-			if (this.optFolder.Checked)	m_oCurrentPath.PathType		= PathTypes.Directory;
-			else if (this.optFile.Checked)	m_oCurrentPath.PathType		= PathTypes.FileLocation;
-			else if (this.optURL.Checked)	m_oCurrentPath.PathType		= PathTypes.WebSite;
+			if (this.optFolder.Checked)	m_oCurrentPath.PathType		= PathTypes.Folder;
+			else if (this.optFile.Checked)	m_oCurrentPath.PathType		= PathTypes.File;
+			else if (this.optURL.Checked)	m_oCurrentPath.PathType		= PathTypes.Url;
 
 			return true;
 		}
@@ -639,9 +639,9 @@ namespace CYVETO.CodeAuditor.WindowsUI
 				// The value must not be null. Setting the option buttons fires CheckedChanged, and
 				// setting the text boxes re-evaluates OK, so the controls follow the loaded path.
 				CYVETO.CodeAuditor.Business.PathTypes iEditType = m_oCurrentPath.PathType;
-				this.optFolder.Checked		= iEditType == PathTypes.Directory;
-				this.optFile.Checked		= iEditType == PathTypes.FileLocation;
-				this.optURL.Checked			= iEditType == PathTypes.WebSite;
+				this.optFolder.Checked		= iEditType == PathTypes.Folder;
+				this.optFile.Checked		= iEditType == PathTypes.File;
+				this.optURL.Checked			= iEditType == PathTypes.Url;
 				this.txtLocation.Text		= m_oCurrentPath.PathLocation;
 				this.txtUrl.Text			= m_oCurrentPath.RootUrl;
 				this.chkRecurse.Checked		= m_oCurrentPath.Recurse;

@@ -304,7 +304,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 						lvPaths.Items.Add(item);
 						break;
 
-					case PathTypes.URL:
+					case PathTypes.Url:
 						item = new ListViewItem(new string[]{"",p.RootUrl+(p.Recurse?"/*":"") + " -> " + p.PathLocation,p.PathException, ("URL")},2);
 						item.Tag = p;
 						item.Checked = p.Enabled;

@@ -3,8 +3,8 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using System.IO;
-using CYVETO.CodeAuditor.Data;
 using CYVETO.CodeAuditor.Business;
+using Path = System.IO.Path;
 
 namespace CYVETO.CodeAuditor.WindowsUI
 {
@@ -667,8 +667,8 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		private bool IsValidDatabase()
 		{
 			IsNextEnabled = EnableDoNext;
-            panelJob.Enabled = this.app.DataAccess.IsValid;
-			return this.app.DataAccess.IsValid;
+            panelJob.Enabled = app.DataAccess.IsValid;
+			return app.DataAccess.IsValid;
 		}
 
         private bool IsValidDatabasePath(string filePath)

@@ -245,7 +245,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
             Job.GetCurrentJob().FileProcessed -= new FileProcessedEventHandler(Job_FileProcessed);
             Job.GetCurrentJob().FileMatched -= new FileMatchedEventHandler(Job_FileMatched);
 
-            if (result == ExecutionResult.Completed)
+            if (result == ExecutionResult.Successful)
             {
                 lblFileName.Text = "Execution complete.";
                 IsNextEnabled = true;
@@ -264,7 +264,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
             this.Cursor = Cursors.Default;
             Speaker.Beep();
 
-            if (result == ExecutionResult.Completed)
+            if (result == ExecutionResult.Successful)
             {
             
                 this.IsBackEnabled = this.IsCloseEnabled = true;

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 
 using CYVETO.CodeAuditor.Business;
-using CYVETO.CodeAuditor.CoreEntities;
 
 namespace CYVETO.CodeAuditor.WindowsUI 
 {

@@ -4,6 +4,7 @@ using System.Text.RegularExpressions;
 using System.Web.Mail;
 
 using CYVETO.CodeAuditor.Business;
+using Path = System.IO.Path;
 
 namespace CYVETO.CodeAuditor.WindowsUI
 {

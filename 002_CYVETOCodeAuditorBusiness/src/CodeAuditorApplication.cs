@@ -50,6 +50,10 @@ namespace CYVETO.CodeAuditor.Business
         private XMLSettings _config;
         private Data _dataAccess;
         private CodeAuditorDataSet _codeAuditorDst;
+        private CaldeVan.Registration _registration;
+        private const string DocumentationLink = "http://www.vendor.example/codeauditor/";
+        private const string ProductsLink = "http://www.vendor.example/";
+        private const string DownloadLink = "http://www.vendor.example/download";
 
         /// <summary>
         /// Reads the settings file beside the program and, with loadData, opens the database it
@@ -61,6 +65,9 @@ namespace CYVETO.CodeAuditor.Business
                 _config = new XMLSettings(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Settings.xml"));
             if (loadData)
                 LoadData();
+            _registration = new CaldeVan.Registration(CaldeVan.enumRegisterType.Uses, 30, gstrProductName, gstrVersion,
+                "Rules on file contents and names, HTML validation, replacing, reports, e-mail and schedules",
+                DocumentationLink, ProductsLink);
         }
 
         public static CodeAuditorApplication App
@@ -108,6 +115,33 @@ namespace CYVETO.CodeAuditor.Business
             {
                 MessageBox.Show(ex.Message, gstrProductName, MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
+        }
+
+        /// <summary>
+        /// The trial check: silent for a scheduled run, else with the registration wizard. The
+        /// program goes on only when it answers Registered or Trialling.
+        /// </summary>
+        public bool CheckRegistration(bool silent)
+        {
+            // The status comes back encrypted with the library's key of 32 zero bytes.
+            string status = _registration.Decrypt(_registration.IsRegistered(silent), new byte[32]);
+            return status == "Registered" || status == "Trialling";
+        }
+
+        /// <summary>
+        /// Shows the about page.
+        /// </summary>
+        public void About()
+        {
+            _registration.ShowAbout();
+        }
+
+        /// <summary>
+        /// Opens the download page on the desktop.
+        /// </summary>
+        public void Update()
+        {
+            System.Diagnostics.Process.Start(DownloadLink);
         }
 
         /// <summary>

@@ -10,3 +10,4 @@ Imports System.Reflection
 <Assembly: CLSCompliant(True)>
 
 <Assembly: AssemblyVersion("3.0.1453.16913")>
+<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("CaldeVanTests")>

@@ -824,7 +824,7 @@ Friend Class PublicMethods
 
         Try
             Dim ipAndHost As Net.IPHostEntry
-            ipAndHost = Net.Dns.GetHostByAddress("192.168.1.5")
+            ipAndHost = Net.Dns.GetHostByAddress(System.Configuration.ConfigurationManager.AppSettings("CaldeVan.WebServiceHost"))
 
             If ipAndHost.HostName.ToString = "devhost.example" Then
                 Return "http://devhost.example:81/WebService/Contact.asmx"

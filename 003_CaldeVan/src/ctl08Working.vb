@@ -472,12 +472,12 @@ Friend Class ctl08Working
         Dim fsHTM As System.IO.FileStream
         Dim swHTM As System.IO.StreamWriter
         Try
-            fsHTM = New System.IO.FileStream(strTempLocation & "\" & strFileName, IO.FileMode.Create)
+            fsHTM = New System.IO.FileStream(System.IO.Path.Combine(strTempLocation, strFileName), IO.FileMode.Create)
             swHTM = New System.IO.StreamWriter(fsHTM)
             swHTM.Write(strHtmlFile)
             swHTM.Close()
             fsHTM.Close()
-            Return strTempLocation & "\" & strFileName
+            Return System.IO.Path.Combine(strTempLocation, strFileName)
         Catch ex As Exception
             'Ask the user wher they want to save it
             If strFileName.Substring(strFileName.LastIndexOf(".") + 1, 3) = "xml" Then

@@ -70,6 +70,7 @@ Partial Friend Class ctl09Paid
 
 	Private Sub cmdActivate_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdRegister.Click
 
+		gobjDataColl.txtRegBox = TxtRegKey.Text
 		DirectCast(Me.Parent, frmWizard).ShowPage(10)
 
 	End Sub

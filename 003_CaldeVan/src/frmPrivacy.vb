@@ -14,8 +14,7 @@ Friend Class frmPrivacy
 
     Public Sub ShowPolicy()
         Dim strFile As String = System.Reflection.Assembly.GetExecutingAssembly.Location
-        strFile = strFile.Substring(0, strFile.LastIndexOf("\"))
-        strFile += "\Privacy.htm"
+        strFile = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(strFile), "Privacy.htm")
         Dim frm As New FormWorking
 
 
@@ -25,7 +24,7 @@ Friend Class frmPrivacy
 
         Try
             Dim hostinfo As System.Net.IPHostEntry
-            hostinfo = System.Net.Dns.GetHostByAddress("203.0.113.10")
+            hostinfo = System.Net.Dns.GetHostByAddress(System.Configuration.ConfigurationManager.AppSettings("CaldeVan.PrivacyHost"))
 
 
             Dim wc As New System.Net.WebClient

@@ -78,6 +78,17 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		private CYVETO.CodeAuditor.Business.JobRule[] jobRules;
 		private Job job;
 
+		private FrmRuleSelection()
+		{
+			InitializeComponent();
+			lblTitle.Text = "Select Rules";
+			lblDescription.Text = "Add the rules this job checks its files against, and set what each rule looks for and where.";
+			// The list draws each rule with the image of what it checks.
+			bmpFileContents = (Bitmap) button1.Image;
+			bmpFileName = (Bitmap) button2.Image;
+			bmpValidateHtml = (Bitmap) button3.Image;
+		}
+
 		/// <summary>
 		/// Clean up any resources being used.
 		/// </summary>

@@ -7,7 +7,8 @@ dotnet build CYVETOCodeAuditor.slnx
 runner="$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"
 export MONO_IOMAP=all
 status=0
-for tests in 001_CYVETOCodeAuditor/src/UnitTests/bin/Debug/net48/CYVETO.CodeAuditor.UnitTests.dll; do
+for tests in 001_CYVETOCodeAuditor/src/UnitTests/bin/Debug/net48/CYVETO.CodeAuditor.UnitTests.dll \
+	003_CaldeVan/CaldeVanTests/bin/Debug/net48/CaldeVanTests.dll; do
 	(cd "$(dirname "$tests")" && xvfb-run -a mono "$runner" "$(basename "$tests")" --noresult) || status=1
 done
 exit $status

@@ -137,11 +137,11 @@ namespace CYVETO.CodeAuditor.Business
         }
 
         /// <summary>
-        /// Opens the download page on the desktop.
+        /// Opens the download page on the desktop (xdg-open: Mono's shell execute does not reach it).
         /// </summary>
         public void Update()
         {
-            System.Diagnostics.Process.Start(DownloadLink);
+            System.Diagnostics.Process.Start("xdg-open", DownloadLink);
         }
 
         /// <summary>

@@ -16,7 +16,7 @@ namespace CYVETO.CodeAuditor.Business
 		/// <summary>
 		/// Turns a wildcard filter into an anchored, case-insensitive regex. Only '.', '*', '+' and
 		/// '$' are escaped, so '?' and other regex characters keep their regex meaning. Example:
-		/// "*.cs" becomes ".*\.cs$", which matches "Main.CS" but not "Main.csx".
+		/// "*.cs" becomes "^.*\.cs$", which matches "Main.CS" but not "Main.csx".
 		/// </summary>
 		public static bool CheckFilter(string sFilter, string sFileName)
 		{
@@ -26,9 +26,9 @@ namespace CYVETO.CodeAuditor.Business
 			searchString = searchString.Replace("*", ".*");
 			searchString = searchString.Replace("+", "\\+");
 			searchString = searchString.Replace("$", "\\$");
-			// Anchors only the end; without a leading '^' the filter can match anywhere before it,
-			// so "a.cs" also matches "data.cs".
-			searchString += "$";
+			// Anchored at both ends, so the mask matches the whole file name: "a.cs" does not
+			// match "data.cs".
+			searchString = "^" + searchString + "$";
 
 			Regex reFilter = new Regex(searchString, RegexOptions.IgnoreCase);
 			return reFilter.Match(sFileName).Success;

@@ -477,10 +477,8 @@ namespace CYVETO.CodeAuditor.Business
 
         private void btnOk_Click(object sender, System.EventArgs e)
         {
-            string sExecPath = Application.ExecutablePath;
-            // The settings file sits next to the executable. The path must contain a backslash, or
-            // Substring gets a length of -1 and throws.
-            sExecPath = sExecPath.Substring(0, sExecPath.LastIndexOf('\\')) + @"\Settings.xml";
+            // The settings file sits in the program's folder.
+            string sExecPath = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Settings.xml");
             XMLSettings seSettings = new XMLSettings(sExecPath);
 
             // Yes is the default result. Only "skip this instance" turns it into No.
@@ -518,8 +516,7 @@ namespace CYVETO.CodeAuditor.Business
             cboReplaceAll.SelectedIndex = 0;
             cboSkip.SelectedIndex = 0;
 
-            string sExecPath = Application.ExecutablePath;
-            sExecPath = sExecPath.Substring(0, sExecPath.LastIndexOf('\\')) + @"\Settings.xml";
+            string sExecPath = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Settings.xml");
             XMLSettings seSettings = new XMLSettings(sExecPath);
 
             switch (seSettings.ReadAttribute("LastReplaceMode"))
@@ -597,15 +594,14 @@ namespace CYVETO.CodeAuditor.Business
             psInfo.FileName = m_sFilename;
             try
             {  
-                // The "edit" verb is tried first. If Process.Start throws, it retries with the
-                // default verb, and a second failure propagates.
+                // The "edit" verb is tried first. If Process.Start throws, the desktop opens the
+                // file, and a second failure propagates.
                 psInfo.Verb = "edit";
                 System.Diagnostics.Process.Start( psInfo );
             }
             catch
             {
-                psInfo.Verb = "";
-                System.Diagnostics.Process.Start( psInfo );
+                System.Diagnostics.Process.Start("xdg-open", "\"" + m_sFilename + "\"");
             }
         }
 

@@ -17,7 +17,7 @@ namespace CYVETO.CodeAuditor.Business
 			sPath = System.IO.Path.Combine(sPath, "Settings.xml");
 			XMLSettings xs = new XMLSettings( sPath );
 			string sExe = xs.ReadAttribute( "ValidatorExecutable" ) ;
-			if(sExe=="") sExe=AppDomain.CurrentDomain.BaseDirectory+"\\Tidy.exe";
+			if(sExe=="") sExe=System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Tidy.exe");
 
 			string sArg = xs.ReadAttribute( "ValidatorArguments" );
 			// The default quotes the file name so paths with spaces stay one argument.

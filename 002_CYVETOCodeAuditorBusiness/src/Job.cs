@@ -132,9 +132,8 @@ namespace CYVETO.CodeAuditor.Business
 
 		public static Job CreateNew()
 		{
-			// Only names like "New Job 7" take part; a name like "New Job 3x" also matches but
-			// makes int.Parse throw.
-			Regex regEx = new Regex(@"^New Job (\d.*)$", RegexOptions.IgnoreCase);
+			// Only names like "New Job 7" take part.
+			Regex regEx = new Regex(@"^New Job (\d+)$", RegexOptions.IgnoreCase);
 			Match m;
 			int iHighestJob = 1;
 			int iTemp;
@@ -559,7 +558,7 @@ namespace CYVETO.CodeAuditor.Business
 							foreach(string tmpFile in qtmpFiles) 
 							{
 								int x = path.PathLocation.Length;
-								if (!path.PathLocation.EndsWith("\\"))
+								if (!path.PathLocation.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
 									x = x + 1;
 								StringBuilder strUrl = new StringBuilder();
 								strUrl.Append(path.RootUrl);
@@ -660,18 +659,13 @@ namespace CYVETO.CodeAuditor.Business
 					continue;
 				}
 		
-				// JobRules is rebuilt from the rows on this access, so the Rule objects here are
-				// new instances, not the ones from the first pass.
-				foreach( JobRule jobRule in JobRules )
+				foreach( JobRule jobRule in jobrules )
 				{
 					if (!jobRule.IsEnabled)
 					{
 						continue;
 					}
 					Rule rule = jobRule.RuleData;
-					// The mode is set per check and put back to Normal after the loop, but an
-					// abort returns without putting it back.
-					rule.SessionReplaceMode = SessionReplaceModes.SkipRule;
 					m_sRuleName = rule.RuleName;
 					OnFileProcessed( EventArgs.Empty );
 					
@@ -682,6 +676,8 @@ namespace CYVETO.CodeAuditor.Business
 							case RuleCheckWhat.FileContents :
 							case RuleCheckWhat.FileName :								
 								cr = rule.Check(sFileContents, file);							
+								if (cr.ResultCode == CheckCodes.BailOut)
+									return ExecutionResult.Aborted;
 								if (cr.ResultCode == CheckCodes.FileIgnored)
 								{
 									// Should be not inserted into the table
@@ -693,7 +689,7 @@ namespace CYVETO.CodeAuditor.Business
 								else
 									cr.Notes = " ";
 								// Anything but CheckFalse is recorded, including non-match codes
-								// other than FileIgnored.
+								// other than FileIgnored and BailOut.
 								if (cr.ResultCode != CheckCodes.CheckFalse)
 								{
 									cr.Filename = file;
@@ -708,7 +704,7 @@ namespace CYVETO.CodeAuditor.Business
 								string path;
 								// One fixed temp file is reused for every HTML check, so runs at
 								// the same time overwrite each other's input.
-								path = System.IO.Path.GetTempPath() + "\\CyvetoCa_TempValidatorFile.htm";
+								path = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "CyvetoCa_TempValidatorFile.htm");
 								System.IO.StreamWriter sr = new System.IO.StreamWriter(path, false);
 								sr.Write(sFileContents);
 								sr.Flush();
@@ -749,8 +745,6 @@ namespace CYVETO.CodeAuditor.Business
 			int iRuleCount = 0;
 			foreach (JobRule jobRule in JobRules)
 			{
-				// Puts back the mode that the per-file loop set for every rule.
-				jobRule.RuleData.SessionReplaceMode = SessionReplaceModes.Normal;
 				if (jobRule.IsEnabled)
 					iRuleCount++;
 			}

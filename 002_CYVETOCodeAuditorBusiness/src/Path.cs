@@ -110,10 +110,10 @@ namespace CYVETO.CodeAuditor.Business
                 // here and written back that way by the setter.
                 if (path.StartsWith("~")) 
                     path = Application.StartupPath + path.Substring(1);
-                // Folder paths always come back with a trailing backslash so callers can append a
+                // Folder paths always come back with a trailing separator so callers can append a
                 // file name directly.
-                if (PathType == PathTypes.Folder && !path.EndsWith(@"\"))
-                    path += @"\";
+                if (PathType == PathTypes.Folder && !path.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
+                    path += System.IO.Path.DirectorySeparatorChar;
                 
                 return path;
 			}

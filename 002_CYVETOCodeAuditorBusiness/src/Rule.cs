@@ -160,15 +160,13 @@ namespace CYVETO.CodeAuditor.Business
             int nextId = 0;
             // Finds names like "New Rule 4" so the new default name uses the next number; "New
             // Rule 4" and "New Rule 9" give "New Rule 10".
-            Regex newRegex = new Regex(@"^New Rule (\d.*)$", RegexOptions.IgnoreCase);
+            Regex newRegex = new Regex(@"^New Rule (\d+)$", RegexOptions.IgnoreCase);
             Match match;
 
 			CodeAuditorDataSet.RuleDataTable ruleDataTable = CodeAuditorApplication.App.CodeAuditorDst.Rule;
 			foreach (CodeAuditorDataSet.RuleRow rule in ruleDataTable.Rows) {
 				match = newRegex.Match(rule.RuleName);
 				if (match.Success) {
-                    // The group also accepts characters after the digits, so a name like "New Rule
-                    // 2b" makes int.Parse throw.
                     testRuleNo = int.Parse(match.Groups[1].Value);
                     if (ruleNo <= testRuleNo)
                     {
@@ -371,17 +369,17 @@ namespace CYVETO.CodeAuditor.Business
                             // ButcherAllFiles and the system will not prompt the form and just replace it. This logic
                             // gets invoked only if we are required to either prompt the user or they have chosen to
                             // skip the form without butchering (aka not just skip instance) all files.
-							if (frmReplacePrompt == null || frmReplacePrompt.DialogResult == DialogResult.OK) {
+							if (frmReplacePrompt == null || frmReplacePrompt.DialogResult == DialogResult.Yes) {
 								if( m_iSessionReplaceMode != SessionReplaceModes.SkipFile && m_iSessionReplaceMode != SessionReplaceModes.SkipRule) {
 									bReplacedInFile = true;
 									// Insert the replaced lineno into the lineno replaced list
 									result.ReplaceLineNo.Add(lineno);
+									strNewText = Replace(strNewText,
+                                        (frmReplacePrompt == null ? ReplaceString : frmReplacePrompt.ReplaceText), 1, m.Index + iCharCount);
 									// Increment the character count to keep track of how
 									// much the file contents have changed.
 
                                     iCharCount += (frmReplacePrompt == null ? ReplaceString.Length : frmReplacePrompt.ReplaceText.Length) - m.Length;
-									strNewText = Replace(strNewText,
-                                        (frmReplacePrompt == null ? ReplaceString : frmReplacePrompt.ReplaceText), 1, m.Index);
 								}
 							} else if(frmReplacePrompt.DialogResult == DialogResult.Abort) {
 								// Abort stops at once, before anything is written, so earlier
@@ -487,10 +485,6 @@ namespace CYVETO.CodeAuditor.Business
                 {
                     // Scrub the filter and make sure filter is actually running
                     string filter = s.Trim();
-                    // Plus and dollar signs are escaped before the mask goes to CheckFilter, so
-                    // they stay literal in file names.
-                    filter = filter.Replace(@"+", @"\+");
-                    filter = filter.Replace(@"$", @"\$");
 
                     // A leading "-" marks an exclusion mask; a match on it rejects the file at
                     // once, whatever the earlier masks matched.
@@ -588,7 +582,7 @@ namespace CYVETO.CodeAuditor.Business
 
 
         /// <summary>
-        /// Gets or sets the file filter for this rule, split on ; and returned as an array.
+        /// Gets or sets the file filter for this rule, split on ; or , and returned as an array.
         /// </summary>
         public string[] FileFilters
         {
@@ -598,7 +592,7 @@ namespace CYVETO.CodeAuditor.Business
                 // for IsValid, though MatchesFilter skips it.
                 return m_rule.IsFileFilterNull() ? 
                     new string[0] : 
-                    m_rule.FileFilter.Split(';');
+                    m_rule.FileFilter.Split(';', ',');
             }
             set { m_rule.FileFilter = String.Join(";", value); }
         }

@@ -122,12 +122,10 @@ namespace CYVETO.CodeAuditor.Business
 		/// <param name="value"></param>
 		public static void SetValue(string name, string value)
 		{
-			// New names are added clean, so they are not written by Save until their value is set
-			// again.
 			if(!_settings.ContainsKey(name))
 				_settings.Add(name, new SettingValue(value));
-			else
-				((SettingValue)_settings[name]).Value = value;
+			// Setting the value marks it dirty, so Save writes new names too.
+			((SettingValue)_settings[name]).Value = value;
 		}
 
 		/// <summary>

@@ -21,7 +21,7 @@ Friend Module Validation
     ''' <returns>True if valid, False if not</returns>
     ''' <remarks></remarks>
     Public Function ValidMMYYDate(ByVal DateText As String) As Boolean
-        If Regex.IsMatch(DateText, "[0-9]{2}/[0-9]{2}") Then
+        If Regex.IsMatch(DateText, "^[0-9]{2}/[0-9]{2}$") Then
             ' Compares the two-digit years as strings. An expiry year equal to the current one
             ' passes whatever the month.
             If Right(DateText, 2) >= Right(Year(Date.Now).ToString, 2) Then

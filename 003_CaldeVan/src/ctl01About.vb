@@ -36,11 +36,11 @@ Friend Class ctl01About
     End Function
 
     Private Sub lnkDocumentation_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles lnkDocumentation.LinkClicked
-        Process.Start(gobjDataColl.strProductDocoLink)
+        Process.Start("xdg-open", gobjDataColl.strProductDocoLink)
     End Sub
 
     Private Sub lnkProducts_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles lnkProducts.LinkClicked
-        Process.Start(gobjDataColl.strCYVETOProductsLink)
+        Process.Start("xdg-open", gobjDataColl.strCYVETOProductsLink)
     End Sub
 
     Private Sub lnkPrivacy_LinkClicked(ByVal sender As Object, ByVal e As LinkLabelLinkClickedEventArgs) Handles lnkPrivacy.LinkClicked

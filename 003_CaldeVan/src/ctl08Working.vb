@@ -454,7 +454,7 @@ Friend Class ctl08Working
                        "Please find the file to be attached here " & gOrderFormSaveFileName & ControlChars.Lf & ControlChars.Cr & _
                        ControlChars.Lf & ControlChars.Cr & " By clicking OK your default email application will be launched attach the file and send the email to continue with the registration process")
                 Try
-                    Process.Start("mailto:info@registration.example?subject=CYVETO Registration Details&Body=Please send this email so we can process your registration <br> " & CreateXMLString)
+                    Process.Start("xdg-open", """mailto:info@registration.example?subject=CYVETO Registration Details&Body=Please send this email so we can process your registration <br> " & CreateXMLString & """")
                 Catch ex
                 End Try
                 EmailError = True

@@ -79,7 +79,7 @@ Partial Friend Class ctl09Paid
 
 		' A missing or empty path shows the error instead of starting a process.
 		If File.Exists(gOrderFormSaveFileName) Then
-			System.Diagnostics.Process.Start(gOrderFormSaveFileName)
+			System.Diagnostics.Process.Start("xdg-open", """" & gOrderFormSaveFileName & """")
 		Else
 			MessageBox.Show("Could not find the file at " & gOrderFormSaveFileName, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 		End If

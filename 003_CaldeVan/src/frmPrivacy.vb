@@ -51,7 +51,7 @@ Friend Class frmPrivacy
                 MessageBox.Show("Could not save the current privacy page" & _
                     vbCrLf & vbCrLf & ex.Message, "CYVETO Registration", _
                     MessageBoxButtons.OK, MessageBoxIcon.Information)
-                System.Diagnostics.Process.Start("http://www.vendor.example/company/privacy.aspx")
+                System.Diagnostics.Process.Start("xdg-open", "http://www.vendor.example/company/privacy.aspx")
             End Try
         Catch SocketEx As System.Net.Sockets.SocketException
             'no connection - use the local copy
@@ -62,7 +62,7 @@ Friend Class frmPrivacy
         End Try
 
         If System.IO.File.Exists(strFile) Then
-            System.Diagnostics.Process.Start(strFile)
+            System.Diagnostics.Process.Start("xdg-open", """" & strFile & """")
         Else
             MessageBox.Show("Cannot locate the Privacy.htm file and you are not connected to the internet", _
                 "CYVETO Registration", MessageBoxButtons.OK, MessageBoxIcon.Warning)

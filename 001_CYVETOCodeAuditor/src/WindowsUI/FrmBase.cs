@@ -8,7 +8,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 {
 	/// <summary>
 	/// Base of every step of the wizard: the header (background, title, description and logo),
-	/// which each step adds to its own controls, the Back, Next, Close and Finish buttons and the
+	/// the Back, Next, Close and Finish buttons and the
 	/// menu. Closing the wizard saves and ends the program.
 	/// </summary>
 	public class FrmBase : Form
@@ -54,6 +54,8 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			picLogo.Size = new Size(56, 24);
 			picLogo.Name = "picLogo";
 
+			// The header is the base's own; the labels and logo stand in front of the background.
+			Controls.AddRange(new Control[] {lblTitle, lblDescription, picLogo, picBackGround});
 			ClientSize = new Size(544, 424);
 			btnBack = NewButton("btnBack", "< &Back", 200, new EventHandler(btnBack_Click));
 			btnNext = NewButton("btnNext", "&Next >", 280, new EventHandler(btnNext_Click));

@@ -727,7 +727,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			ChangeBinding(txtNotes.DataBindings, "Text", jobRules, "RuleData.Note");
 			ChangeBinding(chkShouldReplace.DataBindings, "Checked", jobRules, "RuleData.ShouldReplace");
 			ChangeBinding(panelReplace.DataBindings, "Enabled", jobRules, "RuleData.ShouldReplace");
-			ChangeBinding(cboReplaceMode.DataBindings, "SelectedIndex", jobRules, "RuleData.ReplaceMode");
+			ChangeBinding(cboReplaceMode.DataBindings, "SelectedIndex", jobRules, "RuleData.ReplaceMode", null, new ConvertEventHandler(RuleDataReplaceModeParse));
 			ChangeBinding(txtReplaceString.DataBindings, "Text", jobRules, "RuleData.ReplaceString");
 			ExceptionDataBind();
 
@@ -869,6 +869,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 
 			//Deletes Record
 			rule.Delete();
+			app.TrySave();
 
 			//Updates the List
 			ExceptionDataBind();
@@ -1031,6 +1032,11 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		private void RuleDataCheckWhatParse(object sender, System.Windows.Forms.ConvertEventArgs e)
 		{
 			e.Value = (RuleCheckWhat) e.Value;
+		}
+
+		private void RuleDataReplaceModeParse(object sender, System.Windows.Forms.ConvertEventArgs e)
+		{
+			e.Value = (ReplaceModes) e.Value;
 		}
 
 		private void chkShouldReplace_CheckedChanged(object sender, System.EventArgs e)

@@ -227,7 +227,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		{
 			try 
 			{
-                System.Diagnostics.Process.Start(e.Link.LinkData.ToString());
+                System.Diagnostics.Process.Start("xdg-open", e.Link.LinkData.ToString());
 			}
 			catch (Exception ex)
 			{
@@ -274,7 +274,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 
 		private void txtInfo_LinkClicked(object sender, System.Windows.Forms.LinkLabelLinkClickedEventArgs e)
 		{
-			System.Diagnostics.Process.Start("http://www.vendor.example/codeauditor/");
+			System.Diagnostics.Process.Start("xdg-open", "http://www.vendor.example/codeauditor/");
 		}
 	}
 }

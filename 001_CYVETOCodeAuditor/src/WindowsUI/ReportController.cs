@@ -38,7 +38,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		/// </summary>
 		public string GenerateReport(ReportType type, string reportDirectory)
 		{
-		    string exeDir = new FileInfo(System.Windows.Forms.Application.ExecutablePath).DirectoryName;
+		    string exeDir = AppDomain.CurrentDomain.BaseDirectory;
 		    string saveDir = Path.Combine(exeDir, "Reports");
 
 		    if (reportDirectory != null)
@@ -55,11 +55,12 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			GetReportGenerator(type, out report, out xmlPath, out xsltPath);
 
 			// Both names are relative. For a job named "Web: App", a Standard report goes to
-			// saveDir\Web App - Standard Report.xml and refers to saveDir\Xsl\StandardReport.xslt.
+			// saveDir/Web App - Standard Report.xml and refers to Reports/Xsl/StandardReport.xslt
+			// beside the program by its file: address, which holds no spaces.
 			xmlPath = Path.Combine(saveDir, xmlPath);
-			xsltPath = Path.Combine(saveDir, xsltPath);
+			xsltPath = Path.Combine(exeDir, "Reports", xsltPath);
 
-			report.SaveToXml(xmlPath, xsltPath);
+			report.SaveToXml(xmlPath, new Uri(xsltPath).AbsoluteUri);
 			return xmlPath;
 		}
 
@@ -74,16 +75,16 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			message.Bcc = _job.EmailBcc;
 			message.Subject = _job.EmailSubject;
 
-		    string exeDir = new FileInfo(System.Windows.Forms.Application.ExecutablePath).DirectoryName;
+		    string exeDir = AppDomain.CurrentDomain.BaseDirectory;
 		    string saveDir = Path.Combine(exeDir, "Reports");
 		    saveDir = Directory.CreateDirectory(Path.Combine(exeDir, "Reports")).FullName;
 
             // The images are attached by file name so the hidden img tags in the body can refer to
-            // them. They must already exist under Reports\Images.
-            message.Attachments.Add(new MailAttachment(saveDir + @"\Images\ft_cyveto.gif"));
-            message.Attachments.Add(new MailAttachment(saveDir + @"\Images\reportCyvetoLogo.gif"));
-            message.Attachments.Add(new MailAttachment(saveDir + @"\Images\plus.gif"));
-            message.Attachments.Add(new MailAttachment(saveDir + @"\Images\minus.gif"));
+            // them. They must already exist under Reports/Images.
+            message.Attachments.Add(new MailAttachment(Path.Combine(saveDir, "Images", "ft_cyveto.gif")));
+            message.Attachments.Add(new MailAttachment(Path.Combine(saveDir, "Images", "reportCyvetoLogo.gif")));
+            message.Attachments.Add(new MailAttachment(Path.Combine(saveDir, "Images", "plus.gif")));
+            message.Attachments.Add(new MailAttachment(Path.Combine(saveDir, "Images", "minus.gif")));
 		    string defaultXml, defaultXslt;
 		    Report summaryReport;
 		    GetReportGenerator(ReportType.Summary, out summaryReport, out defaultXml, out defaultXslt);
@@ -112,8 +113,8 @@ namespace CYVETO.CodeAuditor.WindowsUI
 
             // The temp folder is created before writing. Every send rewrites the same
             // DetailedReport.htm.
-            Directory.CreateDirectory(exeDir + @"\Reports\Temp");
-			string filePath = exeDir + @"\Reports\Temp\DetailedReport.htm";
+            Directory.CreateDirectory(Path.Combine(saveDir, "Temp"));
+			string filePath = Path.Combine(saveDir, "Temp", "DetailedReport.htm");
 
 			StreamWriter sw = new StreamWriter(filePath);
             // This reassigns report to the requested type after the body has been built from the
@@ -143,12 +144,12 @@ namespace CYVETO.CodeAuditor.WindowsUI
 				case ReportType.Standard:
 					generator = _job.CreateReport(Business.ReportType.StandardReport);
 					defaultXml = StripIllegalCharacters(_job.JobName) + " - Standard Report.xml";
-					defaultXslt = @"Xsl\StandardReport.xslt";
+					defaultXslt = Path.Combine("Xsl", "StandardReport.xslt");
 					break;
 				case ReportType.Summary:
 					generator = _job.CreateReport(Business.ReportType.SummaryReport);
 					defaultXml = StripIllegalCharacters(_job.JobName) + " Summary.xml";
-					defaultXslt = @"Xsl\EmailTemplate.xslt";
+					defaultXslt = Path.Combine("Xsl", "EmailTemplate.xslt");
 					break;
 				default:
 					throw new ApplicationException("A request for an unsupported type of report is made.");
@@ -161,7 +162,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		/// </summary>
 		private string StripIllegalCharacters(string s)
 		{
-			return Regex.Replace(s, "[\\/:*?\"<>|]", ""); 
+			return Regex.Replace(s, "[\\\\/:*?\"<>|]", ""); 
 		}
 	}
 }

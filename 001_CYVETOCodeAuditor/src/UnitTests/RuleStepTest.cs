@@ -1,0 +1,90 @@
+using System;
+using System.IO;
+using System.Threading;
+using System.Windows.Forms;
+using NUnit.Framework;
+using CYVETO.CodeAuditor.Business;
+using CYVETO.CodeAuditor.WindowsUI;
+using IOPath = System.IO.Path;
+using ReportType = CYVETO.CodeAuditor.WindowsUI.ReportType;
+
+namespace CYVETO.CodeAuditor.UnitTests
+{
+	/// <summary>
+	/// The rules step (FrmRuleSelection, an instance of the test's own on a job of its own) and
+	/// the report's file name.
+	/// </summary>
+	[TestFixture, Apartment(ApartmentState.STA)]
+	public class RuleStepTest
+	{
+		private Job oldJob;
+
+		[SetUp]
+		public void SetUp() { oldJob = Job.GetCurrentJob(); }
+
+		/// <summary>Settings.xml keeps the current job, so it is set back to one the seed holds.</summary>
+		[TearDown]
+		public void TearDown() { Job.SetCurrentJob(oldJob); JobRunTest.DeleteDirs(); }
+
+		private static Form ShowRuleStep(Rule rule)
+		{
+			Job job = Job.CreateNew();
+			JobRule.CreateNew(job, rule);
+			CodeAuditorApplication.App.TrySave();
+			Job.SetCurrentJob(job);
+			Form frm = (Form)Activator.CreateInstance(typeof(FrmRuleSelection), true);
+			frm.Show();
+			return frm;
+		}
+
+		private static Control Find(Form frm, string name) { return frm.Controls.Find(name, true)[0]; }
+
+		[Test]
+		public void DeletedExceptionIsSaved()
+		{
+			Rule rule = Rule.CreateNew();
+			RuleException.CreateNew(rule);
+			using (Form frm = ShowRuleStep(rule))
+			{
+				((TabControl)Find(frm, "tabControl1")).SelectedIndex = 2; // Exceptions
+				Assert.AreEqual(1, rule.Exceptions.Length);
+				((Button)Find(frm, "btnDelException")).PerformClick();
+				try
+				{
+					Assert.AreEqual(0, rule.Exceptions.Length);
+					Assert.IsNull(CodeAuditorApplication.App.CodeAuditorDst.RuleException.GetChanges());
+					Assert.DoesNotThrow(() => RuleException.CreateNew(rule));
+				}
+				finally { CodeAuditorApplication.App.TrySave(); }
+			}
+		}
+
+		[Test]
+		public void ReplaceWithoutAskingReachesTheRule()
+		{
+			Rule rule = JobRunTest.ReplaceRule("foo", "x", ReplaceModes.Interactive);
+			using (Form frm = ShowRuleStep(rule))
+			{
+				((TabControl)Find(frm, "tabControl1")).SelectedIndex = 1; // Replace
+				ComboBox cbo = (ComboBox)Find(frm, "cboReplaceMode");
+				cbo.SelectedIndex = 1;
+				cbo.DataBindings["SelectedIndex"].WriteValue();
+				Assert.AreEqual(ReplaceModes.Butcher, rule.ReplaceMode);
+			}
+		}
+
+		[Test]
+		public void ReportOfAJobNamedWithABackslash()
+		{
+			Job job = Job.CreateNew();
+			job.JobName = @"Intranet\Portal " + job.JobId;
+			CodeAuditorApplication.App.TrySave();
+			string dir = JobRunTest.NewDir();
+
+			string xml = new ReportController(job).GenerateReport(ReportType.Standard, dir);
+
+			Assert.AreEqual(IOPath.Combine(dir, "IntranetPortal " + job.JobId + " - Standard Report.xml"), xml);
+			Assert.IsTrue(File.Exists(xml));
+		}
+	}
+}

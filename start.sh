@@ -4,6 +4,8 @@ set -eu
 cd "$(dirname "$0")"
 root="$PWD"
 ./install.sh
+# The mail server stand-in, unless something answers on 127.0.0.1:25 already.
+stubs/smtp
 dotnet build 001_CYVETOCodeAuditor/src/CYVETO.CodeAuditor.csproj >&2
 export PATH="$root/stubs/bin:$PATH"
 export MONO_IOMAP=all

@@ -470,9 +470,9 @@ namespace CYVETO.CodeAuditor.Business
                 return;
             }
 
-            // The highlight uses the original match length, measured from the same start index in
-            // the replaced text.
-            FillTextBox(s, txtChanges, m_iMatchIndex, m_iMatchIndex + m_iMatchLength);
+            // The highlight covers the replacement: the match's length changed by as much as the
+            // text did.
+            FillTextBox(s, txtChanges, m_iMatchIndex, m_iMatchIndex + m_iMatchLength + s.Length - m_sFileContents.Length);
         }
 
         private void btnOk_Click(object sender, System.EventArgs e)

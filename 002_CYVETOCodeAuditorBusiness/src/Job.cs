@@ -928,10 +928,9 @@ namespace CYVETO.CodeAuditor.Business
 
 		public override int GetHashCode() { return m_job.GetHashCode(); }
 		/// <summary>
-		/// Two Jobs are equal when they wrap the same row, and a non-Job argument throws on the
-		/// cast.
+		/// Two Jobs are equal when they wrap the same row; anything else is not equal.
 		/// </summary>
-		public override bool Equals(object obj) { return m_job.Equals(((Job)obj).m_job); }
+		public override bool Equals(object obj) { return obj is Job && m_job.Equals(((Job)obj).m_job); }
 
         public Report CreateReport(ReportType reportType)
         {

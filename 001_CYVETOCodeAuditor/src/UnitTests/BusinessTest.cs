@@ -58,6 +58,8 @@ namespace CYVETO.CodeAuditor.UnitTests
 		[Test]
 		public void CreatedJobSurvivesSaveAndReload()
 		{
+			// The jobs step holds the job list, which hears of every change to a job and its rules.
+			Job.GetJobList();
 			Job job = NewJob(PathTypes.Folder, dir, "*.txt");
 			job.JobName = "Saved " + job.JobId;
 			CodeAuditorApplication.App.TrySave();

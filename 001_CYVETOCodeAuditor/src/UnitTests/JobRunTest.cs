@@ -131,7 +131,7 @@ namespace CYVETO.CodeAuditor.UnitTests
 		[Test]
 		public void ProceedReplacesTheMatch()
 		{
-			string dir = NewDir("a.txt", "one\nfoo two\n");
+			string dir = NewDir("a.txt", "one\ntwo foo\n");
 			string file = IOPath.Combine(dir, "a.txt");
 			Rule rule = ReplaceRule("foo", "x", ReplaceModes.Interactive);
 			CheckResult cr = null;
@@ -143,7 +143,7 @@ namespace CYVETO.CodeAuditor.UnitTests
 			}, () => cr = rule.Check(File.ReadAllText(file), file));
 
 			Assert.AreEqual(1, prompts);
-			Assert.AreEqual("one\nx two\n", File.ReadAllText(file));
+			Assert.AreEqual("one\ntwo x\n", File.ReadAllText(file));
 			Assert.AreEqual("2", cr.ReplaceLineNo.ToString());
 		}
 

@@ -78,6 +78,30 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			Menu = menu;
 		}
 
+		protected override Control.ControlCollection CreateControlsInstance()
+		{
+			return new StepControlCollection(this);
+		}
+
+		/// <summary>
+		/// Adding a control the step already holds sends it to the back, as the steps' designer
+		/// code expects of the header it adds again.
+		/// </summary>
+		private class StepControlCollection : Control.ControlCollection
+		{
+			public StepControlCollection(Form owner) : base(owner)
+			{
+			}
+
+			public override void Add(Control value)
+			{
+				if (Contains(value))
+					value.SendToBack();
+				else
+					base.Add(value);
+			}
+		}
+
 		private Button NewButton(string name, string text, int x, EventHandler click)
 		{
 			Button button = new Button();

@@ -820,7 +820,6 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			int width = (int) drawSize.Width + 18;
 			if (width > this.lstRules.HorizontalExtent)
 				this.lstRules.HorizontalExtent = width;
-			this.lstRules.Select();
 		}
 
 		private void btnAddException_Click(object sender, System.EventArgs e)

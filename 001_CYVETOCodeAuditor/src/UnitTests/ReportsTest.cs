@@ -247,6 +247,10 @@ namespace CYVETO.CodeAuditor.UnitTests
 			info.UseShellExecute = false;
 			info.RedirectStandardOutput = info.RedirectStandardError = true;
 			info.EnvironmentVariables["MONO_IOMAP"] = "all";
+			// A user of its own (home folder, application data, registry), so the run's trial use
+			// is counted there and not in the account that runs the tests.
+			info.EnvironmentVariables["HOME"] = folder;
+			info.EnvironmentVariables.Remove("XDG_CONFIG_HOME");
 			using (Process process = Process.Start(info))
 			{
 				process.StandardOutput.ReadToEndAsync();

@@ -379,8 +379,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			// 
 			// errorp
 			// 
-			this.errorp.BlinkRate = 0;
-			this.errorp.BlinkStyle = System.Windows.Forms.ErrorBlinkStyle.AlwaysBlink;
+			this.errorp.BlinkStyle = System.Windows.Forms.ErrorBlinkStyle.NeverBlink;
 			this.errorp.ContainerControl = this;
 			this.errorp.DataMember = "";
 			// 

@@ -371,7 +371,6 @@ namespace CYVETO.CodeAuditor.WindowsUI
             // 
             // errorp
             // 
-            this.errorp.BlinkRate = 0;
             this.errorp.BlinkStyle = System.Windows.Forms.ErrorBlinkStyle.NeverBlink;
             this.errorp.ContainerControl = this;
             this.errorp.DataMember = "";

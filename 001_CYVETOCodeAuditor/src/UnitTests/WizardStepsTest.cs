@@ -1,0 +1,140 @@
+using System;
+using System.ComponentModel;
+using System.IO;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+
+using NUnit.Framework;
+using CYVETO.CodeAuditor.Business;
+using CYVETO.CodeAuditor.WindowsUI;
+using Path = CYVETO.CodeAuditor.Business.Path;
+using Rule = CYVETO.CodeAuditor.Business.Rule;
+
+namespace CYVETO.CodeAuditor.UnitTests
+{
+	/// <summary>
+	/// The wizard's steps, driven through their own controls on jobs of the tests' own.
+	/// </summary>
+	[TestFixture, Apartment(ApartmentState.STA)]
+	public class WizardStepsTest
+	{
+		private Job oldJob;
+		private string dir;
+
+		[SetUp]
+		public void SetUp()
+		{
+			oldJob = Job.GetCurrentJob();
+			dir = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "ca-wizard-" + Guid.NewGuid().ToString("N"));
+			Directory.CreateDirectory(dir);
+		}
+
+		/// <summary>Settings.xml keeps the current job, so it is set back to one the seed holds.</summary>
+		[TearDown]
+		public void TearDown()
+		{
+			Job.SetCurrentJob(oldJob);
+			Directory.Delete(dir, true);
+		}
+
+		private static Control Find(Control frm, string name)
+		{
+			return frm.Controls.Find(name, true)[0];
+		}
+
+		private static Job CurrentNewJob()
+		{
+			Job job = Job.CreateNew();
+			CodeAuditorApplication.App.TrySave();
+			Job.SetCurrentJob(job);
+			return job;
+		}
+
+		/// <summary>
+		/// The name box's own check, as leaving the box runs it; true when the name is refused.
+		/// </summary>
+		private static bool NameRefused(FrmJobs frm, string name)
+		{
+			Find(frm, "txtJobName").Text = name;
+			CancelEventArgs e = new CancelEventArgs();
+			typeof(FrmJobs).GetMethod("txtJobName_Validating", BindingFlags.Instance | BindingFlags.NonPublic)
+				.Invoke(frm, new object[] {frm, e});
+			return e.Cancel;
+		}
+
+		[Test]
+		public void AddJobAndRenameIt()
+		{
+			FrmJobs frm = FrmJobs.GetFrmJobs;
+			frm.Show();
+			int jobs = CodeAuditorApplication.App.CodeAuditorDst.Job.Count;
+			((Button) Find(frm, "btnAddJob")).PerformClick();
+			Assert.AreEqual(jobs + 1, CodeAuditorApplication.App.CodeAuditorDst.Job.Count);
+
+			Assert.IsTrue(NameRefused(frm, " "));
+			Assert.IsTrue(NameRefused(frm, "Sample Job"));
+			Assert.IsFalse(NameRefused(frm, "Renamed " + jobs));
+			Find(frm, "txtJobName").DataBindings["Text"].WriteValue();
+			CodeAuditorDataSet.JobDataTable table = CodeAuditorApplication.App.CodeAuditorDst.Job;
+			Assert.AreEqual("Renamed " + jobs, table[table.Count - 1].JobName);
+			frm.Hide();
+		}
+
+		[Test]
+		public void AddFolderPath()
+		{
+			Job job = CurrentNewJob();
+			using (FrmChooseFileType frm = new FrmChooseFileType())
+			{
+				frm.Show();
+				Find(frm, "txtLocation").Text = dir;
+				((Button) Find(frm, "btnOk")).PerformClick();
+				Assert.AreEqual(DialogResult.OK, frm.DialogResult);
+			}
+			Assert.AreEqual(1, job.Paths.Length);
+			Assert.AreEqual(PathTypes.Folder, job.Paths[0].PathType);
+			StringAssert.StartsWith(dir, job.Paths[0].PathLocation);
+			Assert.IsFalse(job.CanDelete(), "A job that still has paths cannot be deleted.");
+		}
+
+		[Test]
+		public void EmailSettingsSurviveAReload()
+		{
+			Job job = CurrentNewJob();
+			FrmScheduler frm = FrmScheduler.GetFrmScheduler;
+			frm.Show();
+			((CheckBox) Find(frm, "chkEmail")).Checked = true;
+			Find(frm, "txtEmailTo").Text = "someone@example.com";
+			((Button) Find(frm, "btnNext")).PerformClick();
+			FrmProgress.GetFrmProgress.Hide();
+
+			CodeAuditorApplication reloaded = (CodeAuditorApplication) TestHelper.CreateInstance(
+				typeof(CodeAuditorApplication), new object[] {true, true}, BindingFlags.Instance | BindingFlags.NonPublic);
+			StringAssert.Contains("someone@example.com", reloaded.CodeAuditorDst.Job.FindByJobID(job.JobId).EmailXml);
+		}
+
+		[Test]
+		public void StartRunsTheJobAndMovesOnToFinished()
+		{
+			File.WriteAllText(System.IO.Path.Combine(dir, "a.cs"), "// TODO\n");
+			Job job = CurrentNewJob();
+			Path path = Path.CreateNew(job);
+			path.PathType = PathTypes.Folder;
+			path.PathLocation = dir;
+			Rule rule = Rule.CreateNew();
+			rule.SearchString = "TODO";
+			rule.FileFilter = "*.cs";
+			JobRule.CreateNew(job, rule);
+
+			FrmProgress frm = FrmProgress.GetFrmProgress;
+			frm.Show();
+			((Button) Find(frm, "btnStart")).PerformClick();
+
+			Assert.IsTrue(FrmFinished.GetFrmFinished.Visible);
+			Assert.IsFalse(frm.Visible);
+			Assert.AreEqual(1, CodeAuditorApplication.App.CodeAuditorDst.Report.Select("JobID=" + job.JobId).Length);
+			FrmFinished.GetFrmFinished.Hide();
+		}
+	}
+}

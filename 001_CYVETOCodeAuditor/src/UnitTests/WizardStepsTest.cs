@@ -115,6 +115,24 @@ namespace CYVETO.CodeAuditor.UnitTests
 		}
 
 		[Test]
+		public void CheckingReplaceEnablesItsSettings()
+		{
+			Job job = CurrentNewJob();
+			Rule rule = Rule.CreateNew();
+			JobRule.CreateNew(job, rule);
+			using (Form frm = (Form) Activator.CreateInstance(typeof(FrmRuleSelection), true))
+			{
+				frm.Show();
+				((TabControl) Find(frm, "tabControl1")).SelectedIndex = 1;
+				CheckBox replace = (CheckBox) Find(frm, "chkShouldReplace");
+				frm.ActiveControl = replace;
+				replace.Checked = true;
+				Assert.IsTrue(rule.ShouldReplace);
+				Assert.IsTrue(Find(frm, "panelReplace").Enabled);
+			}
+		}
+
+		[Test]
 		public void StartRunsTheJobAndMovesOnToFinished()
 		{
 			File.WriteAllText(System.IO.Path.Combine(dir, "a.cs"), "// TODO\n");

@@ -195,6 +195,37 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			bindings.Add(binding);
 		}
 
+		/// <summary>
+		/// Commits what the focused control holds into the properties it is bound to, and shows
+		/// the new values in the other controls bound to them, as Validate does on Windows; Mono's
+		/// Validate only says that it is not implemented.
+		/// </summary>
+		public new bool Validate()
+		{
+			Control control = ActiveControl;
+			while (control is ContainerControl && ((ContainerControl) control).ActiveControl != null)
+				control = ((ContainerControl) control).ActiveControl;
+			if (control != null)
+				foreach (Binding binding in control.DataBindings)
+				{
+					binding.WriteValue();
+					ReadBindings(this, binding);
+				}
+			return true;
+		}
+
+		private static void ReadBindings(Control parent, Binding written)
+		{
+			foreach (Control control in parent.Controls)
+			{
+				foreach (Binding binding in control.DataBindings)
+					if (binding != written && binding.BindingManagerBase == written.BindingManagerBase
+						&& binding.BindingMemberInfo.Equals(written.BindingMemberInfo))
+						binding.ReadValue();
+				ReadBindings(control, written);
+			}
+		}
+
 		private void btnBack_Click(object sender, EventArgs e)
 		{
 			if (btnBack.Enabled)

@@ -875,7 +875,7 @@ namespace CYVETO.CodeAuditor.Business
 				m_job.JobName = value;
 				//- Nasty hack to get the job name in the treenode to update
 				if (JobCountChanged != null)
-					JobCountChanged(this.JobRow, new EventArgs());
+					JobCountChanged(this, new EventArgs());
 			}
 		}
 

@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
 using NUnit.Framework;
@@ -57,6 +58,50 @@ namespace CYVETO.CodeAuditor.UnitTests
 				}
 				finally { CodeAuditorApplication.App.TrySave(); }
 			}
+		}
+
+		[Test]
+		public void EditAfterAddGoesToTheNewRuleOnly()
+		{
+			Rule first = Rule.CreateNew();
+			string firstName = first.RuleName;
+			using (Form frm = ShowRuleStep(first))
+			{
+				System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer();
+				timer.Interval = 100;
+				timer.Tick += delegate
+				{
+					Form add = Application.OpenForms.OfType<FrmAddRule>().FirstOrDefault(f => f.Visible);
+					if (add == null) return;
+					((RadioButton)Find(add, "optNewRule")).Checked = true;
+					((Button)Find(add, "btnOk")).PerformClick();
+				};
+				timer.Start();
+				try { ((Button)Find(frm, "btnAddRule")).PerformClick(); }
+				finally { timer.Dispose(); }
+
+				Control txtRuleName = Find(frm, "txtRuleName");
+				WizardStepsTest.FocusOn(txtRuleName);
+				txtRuleName.Text = "Console calls";
+				WizardStepsTest.FocusOn(Find(frm, "cmbFileFilter"));
+
+				JobRule[] rules = JobRule.GetJobRuleList(Job.GetCurrentJob());
+				Assert.AreEqual(2, rules.Length);
+				Assert.AreEqual(firstName, rules[0].RuleName);
+				Assert.AreEqual("Console calls", rules[1].RuleName);
+			}
+		}
+
+		[Test]
+		public void SearchAndExceptionsPagesHoldTheirControls()
+		{
+			using (Form frm = ShowRuleStep(Rule.CreateNew()))
+				foreach (string name in new[] { "tabPage1", "tabPage3" })
+				{
+					Control page = Find(frm, name);
+					foreach (Control control in page.Controls)
+						Assert.IsTrue(page.ClientRectangle.Contains(control.Bounds), name + ": " + control.Name + " " + control.Bounds);
+				}
 		}
 
 		[Test]

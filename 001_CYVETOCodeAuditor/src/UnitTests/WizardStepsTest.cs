@@ -81,6 +81,39 @@ namespace CYVETO.CodeAuditor.UnitTests
 			frm.Hide();
 		}
 
+		/// <summary>
+		/// Puts the focus on a control as a click or Tab does; the control left is validated.
+		/// </summary>
+		internal static void FocusOn(Control control)
+		{
+			control.Focus();
+			Application.DoEvents();
+		}
+
+		[Test]
+		public void RenameAfterAddChangesTheSelectedJobOnly()
+		{
+			FrmJobs frm = FrmJobs.GetFrmJobs;
+			frm.Show();
+			Button add = (Button) Find(frm, "btnAddJob");
+			add.PerformClick();
+			add.PerformClick();
+			CodeAuditorDataSet.JobDataTable table = CodeAuditorApplication.App.CodeAuditorDst.Job;
+			string before = table[table.Count - 2].JobName;
+			string name = "Audit " + table.Count;
+			Control txtJobName = Find(frm, "txtJobName");
+			Application.DoEvents();
+			Assert.IsTrue(txtJobName.Focused, "Add puts the focus in the name box.");
+			txtJobName.Text = name;
+			FocusOn(Find(frm, "txtJobNotes"));
+
+			Assert.AreEqual(name, table[table.Count - 1].JobName);
+			Assert.AreEqual(before, table[table.Count - 2].JobName);
+			Assert.AreEqual(name + " (0 rules)", Find(frm, "cboJobs").Text);
+			Assert.AreEqual(name, txtJobName.Text);
+			frm.Hide();
+		}
+
 		[Test]
 		public void AddFolderPath()
 		{

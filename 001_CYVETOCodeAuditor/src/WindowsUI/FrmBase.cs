@@ -185,7 +185,13 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		{
 			Binding old = bindings[propertyName];
 			if (old != null)
+			{
 				bindings.Remove(old);
+				// Mono leaves a removed binding hooked to the control: it would go on writing the
+				// control's value into, and reading it from, its old list's current item.
+				old.DataSourceUpdateMode = DataSourceUpdateMode.Never;
+				old.ControlUpdateMode = ControlUpdateMode.Never;
+			}
 
 			Binding binding = new Binding(propertyName, dataSource, dataMember);
 			if (format != null)

@@ -510,6 +510,8 @@ namespace CYVETO.CodeAuditor.WindowsUI
             jobs = Job.GetJobList();
             cboJobs.DataSource = jobs;
             cboJobs.DisplayMember = "JobCount";
+            // Mono's CurrencyManager hands a renamed job's ItemChanged on to no list control.
+            jobs.ListChanged += delegate { cboJobs.Invalidate(); };
 
             ChangeBinding(txtJobName.DataBindings, "Text", jobs, "JobName");
             ChangeBinding(txtJobNotes.DataBindings, "Text", jobs, "Notes");

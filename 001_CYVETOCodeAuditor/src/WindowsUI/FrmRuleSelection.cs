@@ -90,6 +90,20 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		}
 
 		/// <summary>
+		/// Mono's TabControl gives its pages their new size as soon as it is scaled, so a page would
+		/// stretch its anchored controls before they are scaled too; the pages lay out once all is
+		/// scaled.
+		/// </summary>
+		protected override void ScaleCore(float dx, float dy)
+		{
+			foreach (TabPage page in tabControl1.TabPages)
+				page.SuspendLayout();
+			base.ScaleCore(dx, dy);
+			foreach (TabPage page in tabControl1.TabPages)
+				page.ResumeLayout();
+		}
+
+		/// <summary>
 		/// Clean up any resources being used.
 		/// </summary>
 		protected override void Dispose(bool disposing)

@@ -678,6 +678,9 @@ namespace CYVETO.CodeAuditor.Business
 								cr = rule.Check(sFileContents, file);							
 								if (cr.ResultCode == CheckCodes.BailOut)
 									return ExecutionResult.Aborted;
+								// The next rules check the text as this rule's replacements left it.
+								if (cr.ReplaceLineNo.Count > 0)
+									sFileContents = File.ReadAllText(file);
 								if (cr.ResultCode == CheckCodes.FileIgnored)
 								{
 									// Should be not inserted into the table

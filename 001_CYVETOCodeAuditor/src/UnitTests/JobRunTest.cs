@@ -109,6 +109,20 @@ namespace CYVETO.CodeAuditor.UnitTests
 		}
 
 		[Test]
+		public void SecondReplacingRuleKeepsTheFirstRulesChanges()
+		{
+			string dir = NewDir("a.txt", "class A\n{\n  Console.WriteLine(\"hi\");\n  // TODO second\n}\n");
+			Rule todo = ReplaceRule("TODO", "DONE", ReplaceModes.Butcher);
+			Rule console = ReplaceRule(@"Console\.WriteLine\(", "Debug.WriteLine(", ReplaceModes.Butcher);
+			Job job = NewJob(PathTypes.Folder, dir, todo, console);
+
+			Assert.AreEqual(ExecutionResult.Successful, job.Execute());
+			Assert.AreEqual("class A\n{\n  Debug.WriteLine(\"hi\");\n  // DONE second\n}\n", File.ReadAllText(IOPath.Combine(dir, "a.txt")));
+			CollectionAssert.AreEquivalent(new[] { todo.RuleId + " 4", console.RuleId + " 3" },
+				ReportRows(job).Select(r => r["RuleID"] + " " + r["ReplacedLines"]));
+		}
+
+		[Test]
 		public void PromptChoiceForTheRuleLastsAcrossFiles()
 		{
 			string dir = NewDir("a.txt", "foo a\n", "b.txt", "foo b\n");

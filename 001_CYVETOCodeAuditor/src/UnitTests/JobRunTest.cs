@@ -75,13 +75,22 @@ namespace CYVETO.CodeAuditor.UnitTests
 		/// </summary>
 		internal static int AnswerPrompts(Action<Form> answer, Action run)
 		{
+			return AnswerPrompts<FrmReplacePrompt>(answer, run);
+		}
+
+		/// <summary>
+		/// Runs run while a timer answers every open dialog of type T with answer; returns how many
+		/// were answered.
+		/// </summary>
+		internal static int AnswerPrompts<T>(Action<Form> answer, Action run) where T : Form
+		{
 			int prompts = 0;
 			Exception error = null;
 			System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer();
 			timer.Interval = 100;
 			timer.Tick += delegate
 			{
-				Form f = Application.OpenForms.Cast<Form>().FirstOrDefault(x => x is FrmReplacePrompt && x.Visible);
+				Form f = Application.OpenForms.Cast<Form>().FirstOrDefault(x => x is T && x.Visible);
 				if (f == null) return;
 				prompts++;
 				try { answer(f); }

@@ -1,6 +1,5 @@
 using System;
 using System.IO;
-using System.Linq;
 using System.Threading;
 using System.Windows.Forms;
 using NUnit.Framework;
@@ -67,18 +66,11 @@ namespace CYVETO.CodeAuditor.UnitTests
 			string firstName = first.RuleName;
 			using (Form frm = ShowRuleStep(first))
 			{
-				System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer();
-				timer.Interval = 100;
-				timer.Tick += delegate
+				JobRunTest.AnswerPrompts<FrmAddRule>(add =>
 				{
-					Form add = Application.OpenForms.OfType<FrmAddRule>().FirstOrDefault(f => f.Visible);
-					if (add == null) return;
 					((RadioButton)Find(add, "optNewRule")).Checked = true;
 					((Button)Find(add, "btnOk")).PerformClick();
-				};
-				timer.Start();
-				try { ((Button)Find(frm, "btnAddRule")).PerformClick(); }
-				finally { timer.Dispose(); }
+				}, () => ((Button)Find(frm, "btnAddRule")).PerformClick());
 
 				Control txtRuleName = Find(frm, "txtRuleName");
 				WizardStepsTest.FocusOn(txtRuleName);

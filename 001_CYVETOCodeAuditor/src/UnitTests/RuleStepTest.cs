@@ -26,10 +26,11 @@ namespace CYVETO.CodeAuditor.UnitTests
 		[TearDown]
 		public void TearDown() { Job.SetCurrentJob(oldJob); JobRunTest.DeleteDirs(); }
 
-		private static Form ShowRuleStep(Rule rule)
+		private static Form ShowRuleStep(params Rule[] rules)
 		{
 			Job job = Job.CreateNew();
-			JobRule.CreateNew(job, rule);
+			foreach (Rule rule in rules)
+				JobRule.CreateNew(job, rule);
 			CodeAuditorApplication.App.TrySave();
 			Job.SetCurrentJob(job);
 			Form frm = (Form)Activator.CreateInstance(typeof(FrmRuleSelection), true);
@@ -81,6 +82,31 @@ namespace CYVETO.CodeAuditor.UnitTests
 				Assert.AreEqual(2, rules.Length);
 				Assert.AreEqual(firstName, rules[0].RuleName);
 				Assert.AreEqual("Console calls", rules[1].RuleName);
+			}
+		}
+
+		[Test]
+		public void WhatTheRegexDialogsReturnIsKeptInTheRule()
+		{
+			Rule rule = JobRunTest.ReplaceRule("TODO", "DONE", ReplaceModes.Interactive);
+			using (Form frm = ShowRuleStep(rule, Rule.CreateNew()))
+			{
+				JobRunTest.AnswerPrompts<WindowsUI.REWizard.FrmRegularExpressionWizard>(wizard =>
+				{
+					Find(wizard, "txtPattern").Text = "TO[D]O";
+					((Button)Find(wizard, "btnOk")).PerformClick();
+				}, () => ((Button)Find(frm, "btnEditSearchString")).PerformClick());
+				((TabControl)Find(frm, "tabControl1")).SelectedIndex = 1; // Replace
+				JobRunTest.AnswerPrompts<FrmEditRegex>(edit =>
+				{
+					Find(edit, "txtReplaceString").Text = "FIXED";
+					((Button)Find(edit, "btnOk")).PerformClick();
+				}, () => ((Button)Find(frm, "btnEditReplaceString")).PerformClick());
+
+				((ListBox)Find(frm, "lstRules")).SelectedIndex = 1;
+
+				Assert.AreEqual("TO[D]O", rule.SearchString);
+				Assert.AreEqual("FIXED", rule.ReplaceString);
 			}
 		}
 

@@ -983,6 +983,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 				return;
 			
 			this.txtSearchString.Text = frmREWizard.RegEx;
+			this.txtSearchString.DataBindings["Text"].WriteValue();
 		}
 
 		private void btnEditReplaceString_Click(object sender, System.EventArgs e)
@@ -992,6 +993,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 				return;
 
 			txtReplaceString.Text = frmRegex.RegEx;
+			txtReplaceString.DataBindings["Text"].WriteValue();
 		}
 
 		private void FrmRuleSelection_VisibleChanged(object sender, System.EventArgs e)

@@ -379,7 +379,7 @@ namespace CYVETO.CodeAuditor.Business
 									// Increment the character count to keep track of how
 									// much the file contents have changed.
 
-                                    iCharCount += (frmReplacePrompt == null ? ReplaceString.Length : frmReplacePrompt.ReplaceText.Length) - m.Length;
+                                    iCharCount += m.Result(frmReplacePrompt == null ? ReplaceString : frmReplacePrompt.ReplaceText).Length - m.Length;
 								}
 							} else if(frmReplacePrompt.DialogResult == DialogResult.Abort) {
 								// Abort stops at once, before anything is written, so earlier

@@ -175,11 +175,11 @@ namespace CYVETO.CodeAuditor.UnitTests
 		{
 			string dir = NewDir("a.txt", "foo foo foo\nfoo\n");
 			string file = IOPath.Combine(dir, "a.txt");
-			Rule rule = ReplaceRule("foo", "x", ReplaceModes.Butcher);
+			Rule rule = ReplaceRule("f(o)o", "<$1>", ReplaceModes.Butcher);
 
 			CheckResult cr = rule.Check(File.ReadAllText(file), file);
 
-			Assert.AreEqual("x x x\nx\n", File.ReadAllText(file));
+			Assert.AreEqual("<o> <o> <o>\n<o>\n", File.ReadAllText(file));
 			Assert.AreEqual("1, 1, 1, 2", cr.ReplaceLineNo.ToString());
 		}
 

@@ -81,16 +81,16 @@ namespace CYVETO.CodeAuditor.Business
 			DataSet dstChanges = null;
 			try
 			{
-				// Only the changed rows are sent. AcceptChanges runs only when every adapter
-				// succeeded; on failure the errors are written to the console and nothing is
-				// thrown, so pending changes remain in dst.
+				// Only the changed rows are sent, and each row is accepted as it is written. On
+				// failure the errors are written to the console and thrown, so only the rows not
+				// yet written remain pending in dst.
 				dstChanges = dst.GetChanges();
 				if(dstChanges != null)
 				{
 					// Each adapter writes the table mapped to its own name; tables are written in
 					// array order, so parents in the list precede children.
 					for(int i = 0; i < _das.Length; i++)
-						_das[i].Update(dstChanges);
+						_das[i].Update(dst);
 					dst.AcceptChanges();
 				}
 			}
@@ -122,19 +122,21 @@ namespace CYVETO.CodeAuditor.Business
 								Console.Out.WriteLine(row.GetColumnError(col));
 					}
 				}
+				throw;
 			}
 		}
 
 
 		/// <summary>
-		/// Every report row in the dataset is deleted and saved before the new results are added,
-		/// not just rows of this job. The results queue is read but not emptied.
+		/// The job's report rows in the dataset are deleted and saved before the new results are
+		/// added. The results queue is read but not emptied.
 		/// </summary>
 		public void SaveReport(CodeAuditorDataSet.JobRow job, CodeAuditorDataSet dst, Queue results)
 		{
 			//delete all associated report lines
 			for(int i = dst.Report.Rows.Count - 1; i >= 0; i--)
-				dst.Report.Rows[i].Delete();
+				if(dst.Report[i].JobID == job.JobID)
+					dst.Report.Rows[i].Delete();
 			SaveDataSet(dst);
 			
 			CodeAuditorDataSet.ReportRow row;

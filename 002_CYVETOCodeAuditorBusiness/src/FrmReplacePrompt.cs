@@ -444,7 +444,7 @@ namespace CYVETO.CodeAuditor.Business
                 if (iEnd < text.Length - 1)
                 {
                     j = text.IndexOf('\n', iEnd + 1);
-                    iEnd = (j > -1) ? j : text.Length - 1;
+                    iEnd = (j > -1) ? j : text.Length;
                 }
             }
 

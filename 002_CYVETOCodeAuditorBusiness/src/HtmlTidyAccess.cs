@@ -41,6 +41,7 @@ namespace CYVETO.CodeAuditor.Business
 			m_sResultText = stdError.ReadToEnd();
 			ProcessObj.WaitForExit( 1000 );
 			m_iResponseCode = ProcessObj.ExitCode;
+			ProcessObj.Close();
 		}
 		protected string m_sResultText;
 		public string ResultText

@@ -569,8 +569,15 @@ namespace CYVETO.CodeAuditor.Business
 								qFiles.Enqueue(strUrl.ToString());
 							}
 						}
-						catch
+						catch(Exception ex)
 						{
+							// A path that cannot be listed is reported, as a missing folder is.
+							CheckResult cr = new CheckResult();
+							cr.RuleId = -2;
+							cr.Filename = path.PathLocation;
+							cr.ResultCode = CheckCodes.FileAccessFailed;
+							cr.Notes = ex.Message;
+							qErrors.Enqueue(cr);
 						}
 						break;
 				}
@@ -1206,8 +1213,9 @@ namespace CYVETO.CodeAuditor.Business
         {
             get
             {
-                string bat = "{0} {1}\n" +
-                "' run explorer on the report"
+                // The program's path is quoted so that a folder with spaces stays one command.
+                string bat = "\"{0}\" {1}\n" +
+                "rem run explorer on the report"
                 ;
                 return String.Format(bat,
                 Application.ExecutablePath,

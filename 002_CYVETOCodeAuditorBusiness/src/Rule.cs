@@ -299,7 +299,7 @@ namespace CYVETO.CodeAuditor.Business
                             // The search goes back two newlines, so the marker must sit on the
                             // line just above the match or earlier on the match's own line.
                             int start = sFileContents.LastIndexOf('\n', m.Index);
-                            if (start > -1) start = sFileContents.LastIndexOf('\n', start - 1);
+                            if (start > 0) start = sFileContents.LastIndexOf('\n', start - 1);
                             // The position test is greater than 0, so a marker at the very start
                             // of the searched range is ignored.
                             if(sFileContents.IndexOf(SKIP_NEXT_LINE, start > -1 ? start : 0, m.Index - start) > 0) {
@@ -319,10 +319,13 @@ namespace CYVETO.CodeAuditor.Business
 
 						// So if we are checking whether it should replace, we need to
 						while (tempCharCount < m.Index + iCharCount && tempCharCount > -1) {
-							int linebreakpos = strNewTextCopy.IndexOf('\n', tempCharCount + 1, m.Index - tempCharCount + iCharCount);
+							// The first search starts at the text's first character, so a break
+							// there counts too.
+							int searchFrom = lineno == 0 ? 0 : tempCharCount + 1;
+							int linebreakpos = strNewTextCopy.IndexOf('\n', searchFrom, m.Index - tempCharCount + iCharCount);
 							// If no '\n' is found in range it falls back to '\r', so files with
 							// bare CR line ends still count lines.
-							if (linebreakpos == -1) linebreakpos = strNewTextCopy.IndexOf('\r', tempCharCount + 1, m.Index - tempCharCount + iCharCount);
+							if (linebreakpos == -1) linebreakpos = strNewTextCopy.IndexOf('\r', searchFrom, m.Index - tempCharCount + iCharCount);
 							tempCharCount = linebreakpos;
 							lineno++;
 						}
@@ -385,8 +388,11 @@ namespace CYVETO.CodeAuditor.Business
 								// Abort stops at once, before anything is written, so earlier
 								// replacements in this file are lost.
 								result.ResultCode = CheckCodes.BailOut;
+								frmReplacePrompt.Dispose();
                                 return result;
 							}
+							if (frmReplacePrompt != null)
+								frmReplacePrompt.Dispose();
 						} 
 
 						// Keep checking the next match
@@ -439,7 +445,7 @@ namespace CYVETO.CodeAuditor.Business
 				} else if (!bMatchSuccess && ShouldExist) {
 					result.ResultCode = CheckCodes.CheckTrue;
 				} else {
-					result.ResultCode = CheckCodes.FileIgnored;
+					result.ResultCode = CheckCodes.CheckFalse;
 				}
 			}else if (bExceptMatchSuccess)
 				result.ResultCode = CheckCodes.FileIgnored;

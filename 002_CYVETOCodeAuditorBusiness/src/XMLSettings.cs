@@ -45,6 +45,7 @@ namespace CYVETO.CodeAuditor.Business
 			catch
 			{//If these is an error (its empty for example..)
 				//create an empty xml structure and load
+				xmlReader.Close();
 				XmlTextWriter writer = new XmlTextWriter(filePath, null);
 				writer.Formatting = System.Xml.Formatting.Indented;
 				// The doctype comes first, so the path walk below steps past the first node to

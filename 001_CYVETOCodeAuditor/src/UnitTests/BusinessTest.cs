@@ -118,15 +118,59 @@ namespace CYVETO.CodeAuditor.UnitTests
 		[Test]
 		public void MissingFolderAndBrokenDatabaseAreReported()
 		{
-			Job job = NewJob(PathTypes.Folder, System.IO.Path.Combine(dir, "missing"), "*.txt");
-			job.Execute();
-			Assert.AreEqual(-2, ReportRows(job)[0]["RuleID"]);
+			Job missing = NewJob(PathTypes.Folder, System.IO.Path.Combine(dir, "missing"), "*.txt");
+			missing.Execute();
+			Assert.AreEqual(-2, ReportRows(missing)[0]["RuleID"]);
 
 			string mdb = System.IO.Path.Combine(dir, "broken.mdb");
 			File.WriteAllText(mdb, "not a database");
-			job = NewJob(PathTypes.File, mdb, "*.htm");
+			Job job = NewJob(PathTypes.File, mdb, "*.htm");
 			job.Execute();
 			Assert.AreEqual(-3, ReportRows(job)[0]["RuleID"]);
+			// Another job's run keeps this job's report.
+			Assert.AreEqual(-2, ReportRows(missing)[0]["RuleID"]);
+		}
+
+		[Test]
+		public void IgnoreNextLineInAFileThatOpensWithABlankLine()
+		{
+			File.WriteAllText(System.IO.Path.Combine(dir, "a.txt"), "\nTODO kept\n// CYVETO Code Auditor - Ignore next line\nTODO skipped\n");
+			Job job = NewJob(PathTypes.Folder, dir, "*.txt");
+
+			Assert.AreEqual(ExecutionResult.Successful, job.Execute());
+			Assert.AreEqual("2", ReportRows(job)[0]["LineNumber"]);
+		}
+
+		[Test]
+		public void RequiredPatternThatIsPresentPasses()
+		{
+			string file = System.IO.Path.Combine(dir, "a.txt");
+			File.WriteAllText(file, "// Copyright\n");
+			Rule rule = Rule.CreateNew();
+			rule.SearchString = "Copyright";
+			rule.ShouldExist = true;
+
+			Assert.AreEqual(CheckCodes.CheckFalse, rule.Check(File.ReadAllText(file), file).ResultCode);
+			rule.RuleRow.Delete();
+		}
+
+		[Test]
+		public void FailedSaveIsThrownAndWhatWasWrittenIsNotWrittenAgain()
+		{
+			CodeAuditorDataSet dst = CodeAuditorApplication.App.CodeAuditorDst;
+			string folder = AppDomain.CurrentDomain.BaseDirectory;
+			Rule rule = Rule.CreateNew();
+			Job job = Job.CreateNew();
+			// Another program took the new job's ID in the database first.
+			ReportsTest.Sqlite(folder, "INSERT INTO Job (JobID, JobName) VALUES (" + job.JobId + ", 'taken');");
+			Assert.Catch(() => CodeAuditorApplication.App.DataAccess.SaveDataSet(dst));
+
+			ReportsTest.Sqlite(folder, "DELETE FROM Job WHERE JobID = " + job.JobId + ";");
+			CodeAuditorApplication.App.DataAccess.SaveDataSet(dst);
+			Assert.AreEqual(rule.RuleName, ReportsTest.Sqlite(folder, "SELECT RuleName FROM Rule WHERE RuleID = " + rule.RuleId + ";"));
+			job.JobRow.Delete();
+			rule.RuleRow.Delete();
+			CodeAuditorApplication.App.DataAccess.SaveDataSet(dst);
 		}
 	}
 }

@@ -220,7 +220,7 @@ namespace CYVETO.CodeAuditor.UnitTests
 		/// <summary>
 		/// Runs the SQL on the database in that folder with sqlite3 and gives its output, trimmed.
 		/// </summary>
-		private static string Sqlite(string folder, string sql)
+		internal static string Sqlite(string folder, string sql)
 		{
 			ProcessStartInfo info = new ProcessStartInfo("sqlite3", "CodeAuditor.mdb");
 			info.WorkingDirectory = folder;

@@ -50,5 +50,17 @@ namespace CYVETO.CodeAuditor.UnitTests
 			Settings.SetValue("New Value", null);
 			Assert.IsNull(Settings.GetValue("New Value"), "Value not deleted.");
 		}
+
+		[Test]
+		public void EmptySettingsFileIsRecreated()
+		{
+			string file = System.IO.Path.GetTempFileName();
+			try
+			{
+				new XMLSettings(file).WriteAttribute("DbPath", "x.mdb");
+				Assert.AreEqual("x.mdb", new XMLSettings(file).ReadAttribute("DbPath"));
+			}
+			finally { System.IO.File.Delete(file); }
+		}
 	}
 }

@@ -154,6 +154,12 @@ Public Class RegistrationTests
     End Sub
 
     <Test()> _
+    Public Sub TraceOutputAfterInitGoesToTheLog()
+        Trace.WriteLine("Traced after Init")
+        Assert.That(File.ReadAllText(Path.Combine(mstrFolder, "CaldeVan.log")), Does.Contain("Traced after Init"))
+    End Sub
+
+    <Test()> _
     Public Sub EncryptAndDecryptRoundTrip()
         Assert.AreEqual("Trialling", mobjReg.Decrypt(mobjX.Encrypt("Trialling"), New Byte(31) {}))
         Assert.AreNotEqual("Trialling", mobjX.Encrypt("Trialling"))

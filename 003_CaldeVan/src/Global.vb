@@ -55,7 +55,6 @@ Public Class Registration
             Trace.WriteLineIf(ts.TraceInfo, "Created a new instance of the CYVETORegistration dll: " & Now.ToString)
         Catch ex As Exception
             'The log file is open. This happens when multiple programs try to access it, just continue program as normal
-        Finally
             If Not fs Is Nothing Then fs.Close()
         End Try
 

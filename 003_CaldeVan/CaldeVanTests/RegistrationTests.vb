@@ -173,6 +173,7 @@ Public Class RegistrationTests
         Assert.IsFalse(ValidMMYYDate("13/99"))
         Assert.IsFalse(ValidMMYYDate("12/00"))
         Assert.IsFalse(ValidMMYYDate("x12/99"))
+        Assert.IsFalse(ValidMMYYDate(Format(Date.Now.AddMonths(-1), "MM/yy")))
         Assert.IsTrue(CheckFilled(New TextBox With {.Text = " "}, New ErrorProvider))
     End Sub
 

@@ -22,12 +22,11 @@ Friend Module Validation
     ''' <remarks></remarks>
     Public Function ValidMMYYDate(ByVal DateText As String) As Boolean
         If Regex.IsMatch(DateText, "^[0-9]{2}/[0-9]{2}$") Then
-            ' Compares the two-digit years as strings. An expiry year equal to the current one
-            ' passes whatever the month.
-            If Right(DateText, 2) >= Right(Year(Date.Now).ToString, 2) Then
-                ' The month text is converted to a number here, so "13/99" fails and "00/99"
-                ' passes.
-                If Left(DateText, 2) <= 12 Then
+            ' Compares year and month as "YYMM" strings, so an expiry earlier in the current
+            ' year fails.
+            If Right(DateText, 2) & Left(DateText, 2) >= Format(Date.Now, "yyMM") Then
+                ' The month text is converted to a number here, so "13/99" and "00/99" fail.
+                If Left(DateText, 2) >= 1 And Left(DateText, 2) <= 12 Then
                     Return True
                 Else
                     Return False

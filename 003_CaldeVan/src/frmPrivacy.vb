@@ -29,14 +29,14 @@ Friend Class frmPrivacy
 
             Dim wc As New System.Net.WebClient
             Dim bytRet() As Byte
-            bytRet = wc.DownloadData("http://www.vendor.example/company/privacy.aspx")
+            bytRet = wc.DownloadData("https://www.vendor.example/company/privacy.aspx")
 
             Dim utf As New System.Text.UTF8Encoding()
             Dim html As String
             html = utf.GetString(bytRet)
             Dim intStart, intEnd As Integer
             intStart = html.IndexOf("<!-- Start of privacy policy. Don't Delete this -->")
-            intEnd = html.IndexOf("<!-- End of privacy policy. Don't Delete this -->", intStart)
+            intEnd = html.IndexOf("<!-- End of privacy policy. Don't Delete this -->", Math.Max(intStart, 0))
             If intStart > 0 And intEnd > intStart Then
                 html = html.Substring(intStart, intEnd - intStart)
             End If
@@ -68,6 +68,6 @@ Friend Class frmPrivacy
                 "CYVETO Registration", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End If
 
-        frm.Hide()
+        frm.Close()
     End Sub
 End Class

@@ -858,6 +858,7 @@ Friend Class PublicMethods
         End If
 
         gc.Dispose()
+        verifyResForm.Dispose()
 
 
     End Sub

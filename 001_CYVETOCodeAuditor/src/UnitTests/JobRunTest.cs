@@ -79,8 +79,8 @@ namespace CYVETO.CodeAuditor.UnitTests
 		}
 
 		/// <summary>
-		/// Runs run while a timer answers every open dialog of type T with answer; returns how many
-		/// were answered.
+		/// Runs run while a timer answers every open dialog of type T, the last opened first, with
+		/// answer; returns how many were answered.
 		/// </summary>
 		internal static int AnswerPrompts<T>(Action<Form> answer, Action run) where T : Form
 		{
@@ -90,7 +90,7 @@ namespace CYVETO.CodeAuditor.UnitTests
 			timer.Interval = 100;
 			timer.Tick += delegate
 			{
-				Form f = Application.OpenForms.Cast<Form>().FirstOrDefault(x => x is T && x.Visible);
+				Form f = Application.OpenForms.Cast<Form>().LastOrDefault(x => x is T && x.Visible);
 				if (f == null) return;
 				prompts++;
 				try { answer(f); }

@@ -115,6 +115,36 @@ namespace CYVETO.CodeAuditor.UnitTests
 		}
 
 		[Test]
+		public void EmptyDatabaseChosenInThePathBoxKeepsItsNewJob()
+		{
+			File.Copy(System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CodeAuditor.mdb"), System.IO.Path.Combine(dir, "CodeAuditor.mdb"));
+			ReportsTest.Sqlite(dir, "DELETE FROM Job; DELETE FROM JobRule; DELETE FROM Path; DELETE FROM Report;");
+			string dbPath = CodeAuditorApplication.App.Config.ReadAttribute("DbPath");
+			FrmJobs frm = FrmJobs.GetFrmJobs;
+			frm.Show();
+			try
+			{
+				Control txtDbPath = Find(frm, "txtDbPath");
+				FocusOn(txtDbPath);
+				txtDbPath.Text = System.IO.Path.Combine(dir, "CodeAuditor.mdb");
+				FocusOn(Find(frm, "txtJobNotes"));
+				Assert.AreEqual(0, CodeAuditorApplication.App.CodeAuditorDst.Job.Count);
+
+				JobRunTest.AnswerPrompts<Form>(box => ((Button) box.AcceptButton).PerformClick(),
+					() => ((Button) Find(frm, "btnDeleteJob")).PerformClick());
+				((Button) Find(frm, "btnAddJob")).PerformClick();
+				FocusOn(txtDbPath);
+				FocusOn(Find(frm, "txtJobNotes"));
+				Assert.AreEqual(1, CodeAuditorApplication.App.CodeAuditorDst.Job.Count, "Leaving the unchanged path box reloads nothing.");
+			}
+			finally
+			{
+				frm.Hide();
+				CodeAuditorApplication.App.ReloadDatabase(dbPath);
+			}
+		}
+
+		[Test]
 		public void AddFolderPath()
 		{
 			Job job = CurrentNewJob();

@@ -560,6 +560,9 @@ namespace CYVETO.CodeAuditor.WindowsUI
 
         private void btnDeleteJob_Click(object sender, System.EventArgs e)
         {
+            // With no job left there is nothing to delete.
+            if (!EnableDoNext)
+                return;
             if (MessageBox.Show("Are you sure you want to remove this job?", "Confirming...", MessageBoxButtons.YesNo, MessageBoxIcon.Warning)==DialogResult.No)
                 return;
 
@@ -656,6 +659,8 @@ namespace CYVETO.CodeAuditor.WindowsUI
                 // -1.
                 if (jobs.Length > 0 )
                     this.BindingContext[jobs].Position = 0;
+                // The path box now names the loaded database.
+                bDirty = false;
                 return true;
             }
             catch (Exception ex)

@@ -217,5 +217,33 @@ namespace CYVETO.CodeAuditor.UnitTests
 			Assert.AreEqual(1, CodeAuditorApplication.App.CodeAuditorDst.Report.Select("JobID=" + job.JobId).Length);
 			FrmFinished.GetFrmFinished.Hide();
 		}
+
+		[Test]
+		public void StopThenStartDuringARunStartsNoSecondRun()
+		{
+			File.WriteAllText(System.IO.Path.Combine(dir, "a.txt"), "TODO\n");
+			File.WriteAllText(System.IO.Path.Combine(dir, "b.txt"), "TODO\n");
+			Rule rule = Rule.CreateNew();
+			rule.SearchString = "TODO";
+			rule.FileFilter = "*.txt";
+			Job.SetCurrentJob(JobRunTest.NewJob(PathTypes.Folder, dir, rule));
+			FrmProgress frm = FrmProgress.GetFrmProgress;
+			frm.Show();
+			bool clicked = false;
+			Job.GetCurrentJob().FileProcessed += delegate
+			{
+				if (clicked) return;
+				clicked = true;
+				((Button) Find(frm, "btnStop")).PerformClick();
+				((Button) Find(frm, "btnStart")).PerformClick();
+			};
+
+			((Button) Find(frm, "btnStart")).PerformClick();
+
+			Assert.AreEqual("Job execution aborted", Find(frm, "lblProgress").Text);
+			Assert.IsFalse(FrmFinished.GetFrmFinished.Visible);
+			FrmFinished.GetFrmFinished.Hide();
+			frm.Hide();
+		}
 	}
 }

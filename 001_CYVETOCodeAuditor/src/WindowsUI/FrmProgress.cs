@@ -327,7 +327,8 @@ namespace CYVETO.CodeAuditor.WindowsUI
 
         protected virtual void OnStop()
         {
-            btnStart.Enabled = true;
+            // Stop is enabled only during a run, which enables Start itself once Execute returns.
+            btnStart.Enabled = !btnStop.Enabled;
             btnStop.Enabled = false;
             IsBackEnabled = IsCloseEnabled = true;
             // Only requests a stop. Execute returns later, from inside its own loop.

@@ -61,6 +61,19 @@ namespace CYVETO.CodeAuditor.UnitTests
 		}
 
 		[Test]
+		public void DeletingTheOnlyRuleDisablesNext()
+		{
+			using (Form frm = ShowRuleStep(Rule.CreateNew()))
+			{
+				Assert.IsTrue(Find(frm, "btnNext").Enabled);
+				JobRunTest.AnswerPrompts<Form>(box => ((Button)box.AcceptButton).PerformClick(),
+					() => ((Button)Find(frm, "btnDelRule")).PerformClick());
+				Assert.AreEqual(0, JobRule.GetJobRuleList(Job.GetCurrentJob()).Length);
+				Assert.IsFalse(Find(frm, "btnNext").Enabled);
+			}
+		}
+
+		[Test]
 		public void EditAfterAddGoesToTheNewRuleOnly()
 		{
 			Rule first = Rule.CreateNew();

@@ -723,11 +723,14 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		{
 			jobRules = JobRule.GetJobRuleList(job);
 			lstRules.DataSource = jobRules;
-			// With no rules the editor tabs are disabled and no bindings are made, so nothing
-			// binds to an empty array.
+			// With no rules the editor tabs and Next are disabled and no bindings are made, so
+			// nothing binds to an empty array.
 			tabControl1.Enabled = jobRules.Length > 0;
 			if (jobRules.Length == 0)
+			{
+				EnableNext();
 				return;
+			}
 
 			ChangeBinding(chkEnabled.DataBindings, "Checked", jobRules, "IsEnabled");
 			ChangeBinding(txtRuleName.DataBindings, "Text", jobRules, "RuleData.RuleName");

@@ -23,6 +23,7 @@ namespace Utility
 				elements.Add(str.Substring(current, index - current));
 				current = index + seperator.Length;
 			}
+			elements.Add(str.Substring(current));
 			return ToStringArray(elements);
 		}
 

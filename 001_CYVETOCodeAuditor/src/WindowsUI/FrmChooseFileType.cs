@@ -426,8 +426,9 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			{
 				OpenFileDialog dialog = new OpenFileDialog();
 				dialog.Filter = "All files (*.*)|*.*";
-				dialog.ShowDialog(this);
-				this.txtLocation.Text = dialog.FileName;
+				if (dialog.ShowDialog(this) == DialogResult.OK)
+					this.txtLocation.Text = dialog.FileName;
+				dialog.Dispose();
 			}
 			else
 			{
@@ -499,6 +500,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		private void CheckedChanged(object sender, System.EventArgs e)
 		{	
 			CheckStates();
+			BtnOKEnabled();
 		}
 
 		private void CheckStates()

@@ -353,11 +353,10 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			f.CurrentPath = pathEntry;
 			f.EditMode = true;
 			f.ShowDialog(this);
+			f.Dispose();
 
 			// On Cancel the list is left untouched and no rebind happens.
 			if (f.DialogResult != DialogResult.OK) return;
-
-			f.Dispose();
 
 			DataBind();
 		}
@@ -368,6 +367,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			{
 				FrmChooseFileType f = new FrmChooseFileType();
 				f.ShowDialog(this);
+				f.Dispose();
 
 				if (f.DialogResult != DialogResult.OK) return;
 				DataBind();

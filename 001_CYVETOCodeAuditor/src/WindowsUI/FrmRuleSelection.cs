@@ -828,7 +828,8 @@ namespace CYVETO.CodeAuditor.WindowsUI
 
 			FontStyle fontStyle = (rule.IsEnabled) ? FontStyle.Regular : FontStyle.Strikeout;
 			e.Graphics.DrawImage(image, new Rectangle(1, e.Bounds.Y + 1, 16, 16));
-			e.Graphics.DrawString(rule.RuleName, new Font(this.Font, fontStyle), brush, 18, e.Bounds.Y + 2);
+			using (Font font = new Font(this.Font, fontStyle))
+				e.Graphics.DrawString(rule.RuleName, font, brush, 18, e.Bounds.Y + 2);
 			e.DrawFocusRectangle();
 
 			SizeF drawSize = e.Graphics.MeasureString(rule.RuleName, this.Font);

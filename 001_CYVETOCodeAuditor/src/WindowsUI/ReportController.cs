@@ -116,16 +116,17 @@ namespace CYVETO.CodeAuditor.WindowsUI
             Directory.CreateDirectory(Path.Combine(saveDir, "Temp"));
 			string filePath = Path.Combine(saveDir, "Temp", "DetailedReport.htm");
 
-			StreamWriter sw = new StreamWriter(filePath);
-            // This reassigns report to the requested type after the body has been built from the
-            // summary.
-            GetReportGenerator(type, out report, out defaultXml, out defaultXslt);
+			using (StreamWriter sw = new StreamWriter(filePath))
+			{
+                // This reassigns report to the requested type after the body has been built from
+                // the summary.
+                GetReportGenerator(type, out report, out defaultXml, out defaultXslt);
 
-			defaultXml = Path.Combine(saveDir, defaultXml);
-			defaultXslt = Path.Combine(saveDir, defaultXslt);
+				defaultXml = Path.Combine(saveDir, defaultXml);
+				defaultXslt = Path.Combine(saveDir, defaultXslt);
 
-            sw.Write(report.TransformReport(defaultXslt));
-			sw.Close();
+                sw.Write(report.TransformReport(defaultXslt));
+			}
 			message.Attachments.Add(new MailAttachment(filePath));
 			
 			//This sends the mail	

@@ -38,9 +38,9 @@ namespace CYVETO.CodeAuditor.Business
 		{
 			// The settings file sits beside the executing assembly; CodeBase is a file URI, whose
 			// local path is the assembly's file.
-			string directory = new FileInfo(new Uri(Assembly.GetExecutingAssembly().CodeBase).LocalPath).Directory.FullName;
-			directory += "\\Settings.xml";
-			XMLSettings settings = new XMLSettings(directory);
+			string settingsFile = new FileInfo(new Uri(Assembly.GetExecutingAssembly().CodeBase).LocalPath).Directory.FullName;
+			settingsFile += "\\Settings.xml";
+			XMLSettings settings = new XMLSettings(settingsFile);
 			string filepath = settings.ReadAttribute("DbPath");
 			
 			

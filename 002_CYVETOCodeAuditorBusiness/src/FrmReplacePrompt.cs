@@ -49,10 +49,10 @@ namespace CYVETO.CodeAuditor.Business
             m_match = match;
             // Match.Index is shifted by iReplaceOffset here, and every later position uses the
             // shifted index.
-            Init2(rule, sFileContents, match.Index + iReplaceOffset, match.Length, sFilename);
+            Init(rule, sFileContents, match.Index + iReplaceOffset, match.Length, sFilename);
         }
 
-        public void Init2(Rule rule, string sFileContents, int iMatchIndex, int iMatchLength,
+        public void Init(Rule rule, string sFileContents, int iMatchIndex, int iMatchLength,
                           string sFilename)
         {
             // Assigning txtReplaceString.Text below raises TextChanged, which builds the preview
@@ -427,7 +427,7 @@ namespace CYVETO.CodeAuditor.Business
         /// "ab\ncd\nef\n" with a match at 4 to 5, the text is "ab\ncd\nef" and the selection starts
         /// at 4 with length 1.
         /// </summary>
-        private void FillTextBox(string text, TextBox rtb, int iStartPos, int iEndPos)
+        private void FillTextBox(string text, TextBox textBox, int iStartPos, int iEndPos)
         {
             int iStart = iStartPos;
             int iEnd = iEndPos;
@@ -448,11 +448,11 @@ namespace CYVETO.CodeAuditor.Business
                 }
             }
 
-            rtb.Text = text.Substring(iStart, iEnd - iStart);
+            textBox.Text = text.Substring(iStart, iEnd - iStart);
 
             // Offsets are relative to the excerpt, so the match position is shifted by iStart.
-            rtb.SelectionStart = iStartPos - iStart;
-            rtb.SelectionLength = iEndPos - iStartPos;
+            textBox.SelectionStart = iStartPos - iStart;
+            textBox.SelectionLength = iEndPos - iStartPos;
 
         }
 

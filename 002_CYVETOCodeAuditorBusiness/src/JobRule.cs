@@ -14,7 +14,7 @@ namespace CYVETO.CodeAuditor.Business
 	public class JobRule
 	{
 		#region Data
-        protected Rule m_rJobRule;
+        protected Rule m_rule;
 		private CodeAuditorDataSet.JobRuleRow m_jobRule;
 		#endregion
 
@@ -23,7 +23,7 @@ namespace CYVETO.CodeAuditor.Business
 			m_jobRule = row;      
             // Each JobRule wraps its own new Rule, so changes made to RuleData do not carry over
             // to other JobRule instances.
-            m_rJobRule = new Rule(row.RuleRow);
+            m_rule = new Rule(row.RuleRow);
 		}
 
 		public static JobRule CreateNew(Job job, Rule rule)
@@ -74,7 +74,7 @@ namespace CYVETO.CodeAuditor.Business
         {
             get
             {
-                return m_rJobRule.RuleName;
+                return m_rule.RuleName;
             }
         }
 
@@ -85,7 +85,7 @@ namespace CYVETO.CodeAuditor.Business
         {
             get 
             {
-                return m_rJobRule.RuleId;
+                return m_rule.RuleId;
             }
         }
 
@@ -111,7 +111,7 @@ namespace CYVETO.CodeAuditor.Business
         {
             get 
             {
-                return m_rJobRule;
+                return m_rule;
             }
         }
 

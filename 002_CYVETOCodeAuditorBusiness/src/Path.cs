@@ -1,6 +1,6 @@
 using System;
 using System.Windows.Forms;
-using Rex=System.Text.RegularExpressions;
+using System.Text.RegularExpressions;
 
 namespace CYVETO.CodeAuditor.Business
 {
@@ -22,7 +22,7 @@ namespace CYVETO.CodeAuditor.Business
 	public class Path
 	{
 		private CodeAuditorDataSet.PathRow m_path;
-		private Rex.Regex m_rePathException;
+		private Regex m_rePathException;
 
 		private Path(CodeAuditorDataSet.PathRow row)
 		{
@@ -196,7 +196,7 @@ namespace CYVETO.CodeAuditor.Business
 			try {
 				// ExplicitCapture makes unnamed groups non-capturing; IgnoreCase lets path
 				// exceptions match regardless of case.
-				m_rePathException = new Rex.Regex(m_path.PathException, Rex.RegexOptions.IgnoreCase | Rex.RegexOptions.ExplicitCapture);
+				m_rePathException = new Regex(m_path.PathException, RegexOptions.IgnoreCase | RegexOptions.ExplicitCapture);
 			}
 			catch {
 				// A pattern that does not parse leaves no filter, and Filter then treats every

@@ -181,8 +181,7 @@ namespace CYVETO.CodeAuditor.Business
 			rl.RuleID = nextId;
             rl.RuleName = string.Format("New Rule {0}", ruleNo);
 			rl.RuleNote = string.Empty;
-			// Zero is RuleCheckWhat.FileContents.
-			rl.CheckWhat = 0;
+			rl.CheckWhat = (short) RuleCheckWhat.FileContents;
             rl.DateCreated = rl.DateUpdated = DateTime.Now;
             rl.EmpCreated = rl.EmpUpdated = Environment.UserName + "/" + Environment.MachineName;
 			ruleDataTable.AddRuleRow(rl);
@@ -494,8 +493,8 @@ namespace CYVETO.CodeAuditor.Business
 
                     // A leading "-" marks an exclusion mask; a match on it rejects the file at
                     // once, whatever the earlier masks matched.
-                    bool doesFilterApply = (filter.StartsWith("-"));
-                    if (doesFilterApply)
+                    bool isExclusion = (filter.StartsWith("-"));
+                    if (isExclusion)
                         filter = filter.Remove(0, 1);
 
                     if (filter.Length == 0) continue;
@@ -504,7 +503,7 @@ namespace CYVETO.CodeAuditor.Business
                     bool isMatched = CommonCode.CheckFilter(filter, sFileName);
                     if (isMatched)
                     {
-                        if (doesFilterApply) return false;
+                        if (isExclusion) return false;
                     }
                     // The file passes only if some mask includes it; with filter "*.aspx;-inc*",
                     // "inc1.aspx" is rejected and "a.aspx" accepted.
@@ -646,7 +645,7 @@ namespace CYVETO.CodeAuditor.Business
 		/// </summary>
 		public ReplaceModes ReplaceMode
 		{
-            get { return (ReplaceModes) (m_rule.IsReplaceModeNull() ? 0 : m_rule.ReplaceMode); }
+            get { return m_rule.IsReplaceModeNull() ? ReplaceModes.Interactive : (ReplaceModes) m_rule.ReplaceMode; }
             set { m_rule.ReplaceMode = (short) value; }
 		}
 	
@@ -678,7 +677,7 @@ namespace CYVETO.CodeAuditor.Business
 		/// </summary>
 		public RuleCheckWhat CheckWhat
 		{
-            get { return (RuleCheckWhat) (m_rule.IsCheckWhatNull() ? 0 : m_rule.CheckWhat); }
+            get { return m_rule.IsCheckWhatNull() ? RuleCheckWhat.FileContents : (RuleCheckWhat) m_rule.CheckWhat; }
             set
             {
                 m_rule.CheckWhat = (short)value;

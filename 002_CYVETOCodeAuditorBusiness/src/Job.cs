@@ -533,7 +533,7 @@ namespace CYVETO.CodeAuditor.Business
 						//
 						try 
 						{
-							Queue qtmpFiles = GetFiles(path.PathLocation, (bool) path.Recurse, path, qErrors);
+							Queue qtmpFiles = GetFiles(path.PathLocation, path.Recurse, path, qErrors);
 
 							// Add to the list
 							foreach(object tmpFile in qtmpFiles) 
@@ -552,7 +552,7 @@ namespace CYVETO.CodeAuditor.Business
 					case PathTypes.Url:
 						try
 						{
-							Queue qtmpFiles = GetFiles(path.PathLocation, (bool) path.Recurse, path, qErrors);
+							Queue qtmpFiles = GetFiles(path.PathLocation, path.Recurse, path, qErrors);
 							
 							// Add to the list
 							foreach(string tmpFile in qtmpFiles) 
@@ -1116,10 +1116,9 @@ namespace CYVETO.CodeAuditor.Business
         {
             XmlDocument ep = new XmlDocument();
 
-            XmlElement ee = null;
             if (m_hasEmail == true)
             {
-                ee = (XmlElement)ep.AppendChild(ep.CreateElement("Email"));
+                ep.AppendChild(ep.CreateElement("Email"));
                 ep.DocumentElement.SetAttribute("EmailTo", m_emailTo);
                 ep.DocumentElement.SetAttribute("EmailCc", m_emailCc);
                 ep.DocumentElement.SetAttribute("EmailBcc", m_emailBcc);
@@ -1139,8 +1138,7 @@ namespace CYVETO.CodeAuditor.Business
         {
             if (m_job.IsEmailXmlNull())
                 return;
-            CodeAuditorDataSet.JobRow dr = m_job;
-            SetEmailProperties(dr.EmailXml);
+            SetEmailProperties(m_job.EmailXml);
         }
         #endregion
 

@@ -189,8 +189,7 @@ namespace CYVETO.CodeAuditor.Business
 
                     foreach (DataRow ruleExceptionRow in data.RuleException.Select("RuleID=" + jobRule.RuleID))
                     {
-                        CodeAuditorDataSet.RuleExceptionRow ruleException = (CodeAuditorDataSet.RuleExceptionRow) ruleExceptionRow;
-                        _codeAuditorData.RuleException.ImportRow(ruleException);
+                        _codeAuditorData.RuleException.ImportRow(ruleExceptionRow);
                     }
 
                     _codeAuditorData.JobRule.ImportRow(jobRule);

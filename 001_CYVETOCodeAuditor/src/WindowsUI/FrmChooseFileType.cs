@@ -202,7 +202,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			this.lstExceptions.Name = "lstExceptions";
 			this.lstExceptions.Size = new System.Drawing.Size(296, 82);
 			this.lstExceptions.TabIndex = 26;
-			this.lstExceptions.SelectedIndexChanged += new System.EventHandler(this.lvExceptions_SelectedIndexChanged);
+			this.lstExceptions.SelectedIndexChanged += new System.EventHandler(this.lstExceptions_SelectedIndexChanged);
 			// 
 			// lblAddException
 			// 
@@ -486,7 +486,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			m_oCurrentPath.PathLocation = this.txtLocation.Text;
 			// Recurse is kept only for folder and URL paths; a single file never recurses.
 			m_oCurrentPath.Recurse		= (this.optURL.Checked || this.optFolder.Checked) && this.chkRecurse.Checked;
-			// RootUrl is cleared for every type except WebSite, so a URL left in the box is not
+			// RootUrl is cleared for every type except Url, so a URL left in the box is not
 			// saved.
 			m_oCurrentPath.RootUrl		= this.optURL.Checked ? this.txtUrl.Text : null;
 			m_oCurrentPath.PathException = this.txtPathException.Text;
@@ -551,7 +551,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			}
 		}
 
-		private void lvExceptions_SelectedIndexChanged(object sender, System.EventArgs e)
+		private void lstExceptions_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
 			btnEdit.Enabled = true;
 			btnDel.Enabled = true;

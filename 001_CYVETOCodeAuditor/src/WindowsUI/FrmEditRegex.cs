@@ -16,21 +16,21 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		private System.Windows.Forms.Button btnOk;
 		private System.Windows.Forms.Button btnCancel;
 
-		private string m_sRegEx;
+		private string m_sReplaceString;
 		//
 		// Required designer variable.
 		private System.ComponentModel.Container components = null;
 
 
-		public FrmEditRegex(string regEx)
+		public FrmEditRegex(string replaceString)
 		{
 			//
 			// Required for Windows Form Designer support
 			//
 			InitializeComponent();
 
-			m_sRegEx = regEx;
-			txtReplaceString.Text = regEx;
+			m_sReplaceString = replaceString;
+			txtReplaceString.Text = replaceString;
 		}
 
 
@@ -138,7 +138,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 
 		private void btnOk_Click(object sender, System.EventArgs e)
 		{
-			m_sRegEx = txtReplaceString.Text;
+			m_sReplaceString = txtReplaceString.Text;
 		}
 
 		/// <summary>
@@ -146,7 +146,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		/// </summary>
 		public string RegEx
 		{
-			get { return m_sRegEx; }
+			get { return m_sReplaceString; }
 		}
 	}
 }

@@ -567,7 +567,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
                 return;
 
             Job job = (Job) this.BindingContext[jobs].Current;
-            int longueur = this.BindingContext[jobs].Position;
+            int oldPosition = this.BindingContext[jobs].Position;
             if (!job.CanDelete())
             {
                 MessageBox.Show("There are related rules or paths - please delete them first", "Oops", MessageBoxButtons.OK, MessageBoxIcon.Warning);
@@ -581,9 +581,9 @@ namespace CYVETO.CodeAuditor.WindowsUI
             // After a removal the old position may be past the end. For example, deleting position
             // 2 of 3 jobs leaves 2, so the position becomes 1. Deleting the only job gives -1,
             // which EnableDoNext treats as nothing selected.
-            if (longueur >= jobs.Length )
-                longueur--;
-            this.BindingContext[jobs].Position = longueur;
+            if (oldPosition >= jobs.Length )
+                oldPosition--;
+            this.BindingContext[jobs].Position = oldPosition;
         }
 
         private bool EnableDoNext

@@ -342,12 +342,12 @@ namespace CYVETO.CodeAuditor.WindowsUI
 
 		protected override void OnBack()
 		{
-            FrmScheduler frmConfirmation = FrmScheduler.GetFrmScheduler;
+            FrmScheduler frmScheduler = FrmScheduler.GetFrmScheduler;
 
-            frmConfirmation.Location = this.Location;
-            frmConfirmation.UserApplication = app;
-            frmConfirmation.Text = Job.GetCurrentJob().JobName + " - " + CodeAuditorApplication.gstrProductName;
-            frmConfirmation.Show();
+            frmScheduler.Location = this.Location;
+            frmScheduler.UserApplication = app;
+            frmScheduler.Text = Job.GetCurrentJob().JobName + " - " + CodeAuditorApplication.gstrProductName;
+            frmScheduler.Show();
 			this.Hide();
 		}
 

@@ -864,8 +864,8 @@ namespace CYVETO.CodeAuditor.WindowsUI
 			if (this.BindingContext[lstExceptions.DataSource].Position == -1)
 				return;
 
-			CYVETO.CodeAuditor.Business.RuleException rule = this.BindingContext[lstExceptions.DataSource].Current as CYVETO.CodeAuditor.Business.RuleException;
-			FrmEditException frm = new FrmEditException(ExceptionFormUse.EditException, rule);
+			CYVETO.CodeAuditor.Business.RuleException ruleException = this.BindingContext[lstExceptions.DataSource].Current as CYVETO.CodeAuditor.Business.RuleException;
+			FrmEditException frm = new FrmEditException(ExceptionFormUse.EditException, ruleException);
 			frm.ShowDialog(this);
 			if (frm.DialogResult != DialogResult.OK)
 				return;
@@ -882,10 +882,10 @@ namespace CYVETO.CodeAuditor.WindowsUI
 				return;
 
 			//Record being Deleted
-			CYVETO.CodeAuditor.Business.RuleException rule = this.BindingContext[lstExceptions.DataSource].Current as CYVETO.CodeAuditor.Business.RuleException;
+			CYVETO.CodeAuditor.Business.RuleException ruleException = this.BindingContext[lstExceptions.DataSource].Current as CYVETO.CodeAuditor.Business.RuleException;
 
 			//Deletes Record
-			rule.Delete();
+			ruleException.Delete();
 			app.TrySave();
 
 			//Updates the List

@@ -263,7 +263,7 @@ namespace CYVETO.CodeAuditor.WindowsUI
 		/// </summary>
 		private void FrmStartup_Load(object sender, System.EventArgs e)
 		{
-			((this.Menu as MainMenu).MenuItems[0] as MenuItem).MenuItems[0].Enabled=false;
+			this.Menu.MenuItems[0].MenuItems[0].Enabled=false;
 		}
 
 		private void linkLabel1_LinkClicked(object sender, System.Windows.Forms.LinkLabelLinkClickedEventArgs e)

@@ -32,7 +32,7 @@ namespace CYVETO.CodeAuditor.UnitTests
 		/// <summary>A new temp folder holding the given name/content pairs.</summary>
 		internal static string NewDir(params string[] files)
 		{
-			string dir = IOPath.Combine(IOPath.GetTempPath(), "ca6_" + Guid.NewGuid().ToString("N"));
+			string dir = IOPath.Combine(IOPath.GetTempPath(), "ca-jobrun-" + Guid.NewGuid().ToString("N"));
 			Directory.CreateDirectory(dir);
 			dirs.Add(dir);
 			for (int i = 0; i < files.Length; i += 2)

@@ -45,12 +45,12 @@ namespace CYVETO.CodeAuditor.UnitTests
 		[Test]
 		public void NewSettingIsSaved()
 		{
-			Settings.SetValue("Issue6 New Setting", "mail.example.com");
+			Settings.SetValue("New Setting", "mail.example.com");
 			Settings.Save();
 
 			ProcessStartInfo psi = new ProcessStartInfo("sqlite3", "\"" +
 				System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CodeAuditor.mdb") +
-				"\" \"SELECT [Value] FROM Settings WHERE [Name]='Issue6 New Setting'\"");
+				"\" \"SELECT [Value] FROM Settings WHERE [Name]='New Setting'\"");
 			psi.UseShellExecute = false;
 			psi.RedirectStandardOutput = true;
 			Process p = Process.Start(psi);

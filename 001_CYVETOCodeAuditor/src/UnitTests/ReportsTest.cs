@@ -165,7 +165,7 @@ namespace CYVETO.CodeAuditor.UnitTests
 							if (form.Text == taskName && form.AcceptButton != null)
 							{
 								timer.Stop();
-								((Button) form.AcceptButton).PerformClick();
+								form.AcceptButton.PerformClick();
 								return;
 							}
 					};

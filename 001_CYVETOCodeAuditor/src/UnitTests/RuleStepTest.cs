@@ -66,7 +66,7 @@ namespace CYVETO.CodeAuditor.UnitTests
 			using (Form frm = ShowRuleStep(Rule.CreateNew()))
 			{
 				Assert.IsTrue(Find(frm, "btnNext").Enabled);
-				JobRunTest.AnswerPrompts<Form>(box => ((Button)box.AcceptButton).PerformClick(),
+				JobRunTest.AnswerPrompts<Form>(box => box.AcceptButton.PerformClick(),
 					() => ((Button)Find(frm, "btnDelRule")).PerformClick());
 				Assert.AreEqual(0, JobRule.GetJobRuleList(Job.GetCurrentJob()).Length);
 				Assert.IsFalse(Find(frm, "btnNext").Enabled);

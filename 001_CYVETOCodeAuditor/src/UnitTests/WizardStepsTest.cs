@@ -130,7 +130,7 @@ namespace CYVETO.CodeAuditor.UnitTests
 				FocusOn(Find(frm, "txtJobNotes"));
 				Assert.AreEqual(0, CodeAuditorApplication.App.CodeAuditorDst.Job.Count);
 
-				JobRunTest.AnswerPrompts<Form>(box => ((Button) box.AcceptButton).PerformClick(),
+				JobRunTest.AnswerPrompts<Form>(box => box.AcceptButton.PerformClick(),
 					() => ((Button) Find(frm, "btnDeleteJob")).PerformClick());
 				((Button) Find(frm, "btnAddJob")).PerformClick();
 				FocusOn(txtDbPath);

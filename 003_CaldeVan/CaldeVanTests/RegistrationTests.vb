@@ -69,7 +69,7 @@ Public Class RegistrationTests
         Return frmWiz.Controls.OfType(Of T).SingleOrDefault
     End Function
 
-#Region " One test a job "
+#Region " Status check and about page "
 
     <Test()> _
     Public Sub FreshTrialAnswersTriallingAndCountsOneUse()

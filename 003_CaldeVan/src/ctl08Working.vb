@@ -133,19 +133,19 @@ Friend Class ctl08Working
         End Try
     End Function
     Private Function LodgeOrder() As Boolean
-        'decValue is used to store the value of the transaction.
-        Dim decValue, decRawPrice As Decimal
+        'decTax holds the tax (GST) rate of the transaction.
+        Dim decTax, decRawPrice As Decimal
         Dim tblProducts As DataSet
         Dim intOrderID As Integer = 0
-        Dim strError As String = ""
-        strError = strError & "Computer ID: " & gobjDataColl.txtPCID & " | "
-        strError = strError & "Payment Method " & gobjDataColl.cboPaymentType & " | "
-        strError = strError & "Name on Credit Card: " & gobjDataColl.TxtCardName & " | "
-        strError = strError & "Credit Card Number: " & gobjDataColl.txtCardNo & " | "
-        strError = strError & "Expiration Date: " & gobjDataColl.txtExpiryDate
+        Dim strOrderNotes As String = ""
+        strOrderNotes = strOrderNotes & "Computer ID: " & gobjDataColl.txtPCID & " | "
+        strOrderNotes = strOrderNotes & "Payment Method " & gobjDataColl.cboPaymentType & " | "
+        strOrderNotes = strOrderNotes & "Name on Credit Card: " & gobjDataColl.TxtCardName & " | "
+        strOrderNotes = strOrderNotes & "Credit Card Number: " & gobjDataColl.txtCardNo & " | "
+        strOrderNotes = strOrderNotes & "Expiration Date: " & gobjDataColl.txtExpiryDate
         If gobjDataColl.txtComments.Length > 1 Then
-            strError = strError & "|"
-            strError = strError & "Notes: " & gobjDataColl.txtComments
+            strOrderNotes = strOrderNotes & "|"
+            strOrderNotes = strOrderNotes & "Notes: " & gobjDataColl.txtComments
         End If
         'Declare the Publicly used objects.
         Dim objLib As New PublicMethods
@@ -163,9 +163,9 @@ Friend Class ctl08Working
             decRawPrice = objReg.ProdRegistrationPrice(gobjDataColl.txtProductName, gobjDataColl.cboCurrency, False)
             'GST
             If gobjDataColl.cboCurrency = "AUD" Then
-                decValue = CDec(0.1)
+                decTax = CDec(0.1)
             End If
-            intOrderID = objReg.ClientSubmitOrder(gobjDataColl.txtClientContactID, tblProducts, decRawPrice, decValue, strError)
+            intOrderID = objReg.ClientSubmitOrder(gobjDataColl.txtClientContactID, tblProducts, decRawPrice, decTax, strOrderNotes)
         Catch ex As Exception
             LodgeOrder = False
         End Try
@@ -174,7 +174,7 @@ Friend Class ctl08Working
             Try
                 'After the data has been saved, mail the customer a confirmation email.
                 Dim bolEmailSent As Boolean = False
-                bolEmailSent = objReg.ClientOrderConfirmationEmail(tblProducts, decValue, decRawPrice, intOrderID, CStr(gobjDataColl.cboPaymentType.ToString), gobjDataColl.txtFirstName, gobjDataColl.txtEmail)
+                bolEmailSent = objReg.ClientOrderConfirmationEmail(tblProducts, decTax, decRawPrice, intOrderID, CStr(gobjDataColl.cboPaymentType.ToString), gobjDataColl.txtFirstName, gobjDataColl.txtEmail)
 
             Catch ex As Exception
                 'Even though this failed the data entered will be saved, 
@@ -432,18 +432,18 @@ Friend Class ctl08Working
             Dim objWorkingForm As New FormWorking
             objWorkingForm.Show()
             objWorkingForm.Refresh()
-            Dim objSWRMsg As New System.Web.Mail.MailMessage()
-            objSWRMsg.To = "info@registration.example"
-            objSWRMsg.From = "ProductRegistration@registration.example"
-            objSWRMsg.Attachments.Add(New System.Web.Mail.MailAttachment(gOrderFormSaveFileName))
-            objSWRMsg.Subject = "CYVETO Registration Email"
-            objSWRMsg.BodyFormat = System.Web.Mail.MailFormat.Html
-            objSWRMsg.Body = strHTMLFile.ToString
+            Dim objMailMessage As New System.Web.Mail.MailMessage()
+            objMailMessage.To = "info@registration.example"
+            objMailMessage.From = "ProductRegistration@registration.example"
+            objMailMessage.Attachments.Add(New System.Web.Mail.MailAttachment(gOrderFormSaveFileName))
+            objMailMessage.Subject = "CYVETO Registration Email"
+            objMailMessage.BodyFormat = System.Web.Mail.MailFormat.Html
+            objMailMessage.Body = strHTMLFile.ToString
 
             Dim ex As Exception
             Try
                 System.Web.Mail.SmtpMail.SmtpServer = "mail.registration.example"
-                System.Web.Mail.SmtpMail.Send(objSWRMsg)
+                System.Web.Mail.SmtpMail.Send(objMailMessage)
                 Try
                     System.IO.File.Delete(gOrderFormSaveFileName)
                 Catch ex
@@ -460,24 +460,24 @@ Friend Class ctl08Working
                 EmailError = True
                 bolSubmittedOrder = False
             Finally
-                objSWRMsg = Nothing
+                objMailMessage = Nothing
                 objWorkingForm.Hide()
             End Try
         End If
         Return bolSubmittedOrder
     End Function
-    Private Function SaveUserFile(ByVal strHtmlFile As String, ByVal strFileName As String, ByVal strTempLocation As String) As String
+    Private Function SaveUserFile(ByVal strContents As String, ByVal strFileName As String, ByVal strFolder As String) As String
 
         'Save to the given directory
         Dim fsHTM As System.IO.FileStream
         Dim swHTM As System.IO.StreamWriter
         Try
-            fsHTM = New System.IO.FileStream(System.IO.Path.Combine(strTempLocation, strFileName), IO.FileMode.Create)
+            fsHTM = New System.IO.FileStream(System.IO.Path.Combine(strFolder, strFileName), IO.FileMode.Create)
             swHTM = New System.IO.StreamWriter(fsHTM)
-            swHTM.Write(strHtmlFile)
+            swHTM.Write(strContents)
             swHTM.Close()
             fsHTM.Close()
-            Return System.IO.Path.Combine(strTempLocation, strFileName)
+            Return System.IO.Path.Combine(strFolder, strFileName)
         Catch ex As Exception
             'Ask the user wher they want to save it
             If strFileName.Substring(strFileName.LastIndexOf(".") + 1, 3) = "xml" Then
@@ -495,7 +495,7 @@ Friend Class ctl08Working
                 Dim swFile As System.IO.StreamWriter
                 fsFile = CType(SaveFileDialog1.OpenFile(), IO.FileStream)
                 swFile = New System.IO.StreamWriter(fsFile)
-                swFile.Write(strHtmlFile)
+                swFile.Write(strContents)
                 swFile.Close()
                 fsFile.Close()
                 Return SaveFileDialog1.FileName

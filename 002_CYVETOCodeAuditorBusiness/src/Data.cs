@@ -78,14 +78,12 @@ namespace CYVETO.CodeAuditor.Business
 
 		public void SaveDataSet(CodeAuditorDataSet dst)
 		{
-			DataSet dstChanges = null;
 			try
 			{
 				// Only the changed rows are sent, and each row is accepted as it is written. On
 				// failure the errors are written to the console and thrown, so only the rows not
 				// yet written remain pending in dst.
-				dstChanges = dst.GetChanges();
-				if(dstChanges != null)
+				if(dst.HasChanges())
 				{
 					// Each adapter writes the table mapped to its own name; tables are written in
 					// array order, so parents in the list precede children.
@@ -109,18 +107,6 @@ namespace CYVETO.CodeAuditor.Business
                                 Console.Out.WriteLine(row.GetColumnError(col));
 					}
 
-				}
-				if(dstChanges != null && dstChanges.HasErrors)
-				{
-					foreach(DataTable table in dstChanges.Tables)
-					{
-						if(!table.HasErrors)
-							continue;
-
-						foreach(DataRow row in table.GetErrors())
-							foreach(DataColumn col in row.GetColumnsInError())
-								Console.Out.WriteLine(row.GetColumnError(col));
-					}
 				}
 				throw;
 			}
